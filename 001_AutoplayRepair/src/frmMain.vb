@@ -569,7 +569,7 @@ Public Class frmMain
         Dim RegKey_Handler As Microsoft.Win32.RegistryKey   ' handler-object 
         Dim sProvider As String
         Dim sDefaultIcon As String = "<Missing>"
-        Dim sSystemPath As String = Environment.SystemDirectory & "\" ' system-32 folder 
+        Dim sSystemPath As String = Environment.GetEnvironmentVariable("SystemRoot") & "\System32\" ' system-32 folder 
         Dim iIconIndex As Integer = 0   ' iconindex 
         Dim iTempText As ListBoxExItem  ' listboxItem 
         Dim TempStr2 As String
@@ -1588,7 +1588,7 @@ Public Class frmMain
 
         GR.DrawIcon(GetIcon(Shell32Path, 157, IconSize.Small), LL_Autoplay.Left - 20, LL_Autoplay.Top)
         GR.DrawIcon(GetIcon(Shell32Path, 109, IconSize.Small), LL_Disable.Left - 20, LL_Disable.Top)
-        GR.DrawIcon(GetIcon(System.Environment.GetFolderPath(System.Environment.SpecialFolder.System) & "\Cleanmgr.exe", 0, IconSize.Small), LL_Autorun.Left - 20, LL_Autorun.Top)
+        GR.DrawIcon(GetIcon(System.Environment.GetEnvironmentVariable("SystemRoot") & "\System32\Cleanmgr.exe", 0, IconSize.Small), LL_Autorun.Left - 20, LL_Autorun.Top)
         GR.DrawIcon(GetIcon(RegEditPath, 0, IconSize.Small), LL_Backup.Left - 20, LL_Backup.Top)
         GR.DrawIcon(GetIcon(Shell32Path, 165, IconSize.Small), LL_Settings.Left - 20, LL_Settings.Top)
         GR.DrawIcon(GetIcon(Shell32Path, 221, IconSize.Small), LL_About.Left - 20, LL_About.Top)

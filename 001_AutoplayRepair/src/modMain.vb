@@ -227,11 +227,11 @@ Public Module modMain
     End Structure
 
     Public Const APR_REG As String = "Software\APR"
-    Public Shell32Path As String = Environment.GetFolderPath(Environment.SpecialFolder.System) & "\shell32.dll"
+    Public Shell32Path As String = Environment.GetEnvironmentVariable("SystemRoot") & "\System32\shell32.dll"
     ''' <summary>
     ''' "C:\Windows\System32" gives "C:\Windows\regedit.exe".
     ''' </summary>
-    Public RegEditPath As String = System.IO.Directory.GetParent(Environment.SystemDirectory).FullName & "\regedit.exe"
+    Public RegEditPath As String = System.IO.Directory.GetParent(Environment.GetEnvironmentVariable("SystemRoot") & "\System32").FullName & "\regedit.exe"
     ''' <summary>
     ''' Process ID of the last updater started; 0 until one is launched.
     ''' </summary>
@@ -325,7 +325,7 @@ Public Module modMain
         If InStr(commandstring, "\") < 1 Then
             Dim arpath(1) As String
 
-            arpath(0) = System.Environment.GetFolderPath(System.Environment.SpecialFolder.System)
+            arpath(0) = System.Environment.GetEnvironmentVariable("SystemRoot") & "\System32"
             arpath(1) = System.IO.Directory.GetParent(arpath(0)).FullName()
             Dim c As String = commandstring
 
