@@ -1,0 +1,10 @@
+#!/bin/sh
+# Builds the shell stand-in, the regedit stand-in, both programs and the tests.
+set -e
+here=$(cd "$(dirname "$0")" && pwd)
+cc -shared -fPIC -O2 -o "$here/stubs/win32/libshell32.so" "$here/stubs/win32/win32.c" -lgdiplus
+for name in libuser32.so libUser32.so libkernel32.so; do
+    ln -sf libshell32.so "$here/stubs/win32/$name"
+done
+dotnet build "$here/stubs/Windows/regedit/regedit.vbproj"
+dotnet build "$here/tests/AutoplayRepair.Tests.vbproj"

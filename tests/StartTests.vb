@@ -1,0 +1,51 @@
+Imports Microsoft.Win32
+Imports Autoplay_Repair
+
+Public Class StartTests
+
+    <Fact>
+    Sub MainWindowListsTheHandlersOfACategoryFromAnImportedRegFile()
+        ImportReg("[HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\TestPlayDVD]" & vbCrLf &
+                  """Action""=""Play DVD with Test""" & vbCrLf & """Provider""=""Test Player""" & vbCrLf & vbCrLf &
+                  "[HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\PlayDVDMovieOnArrival]" & vbCrLf &
+                  """TestPlayDVD""=""""" & vbCrLf)
+        Using frm As frmMain = ShowMain()
+            ' The first tab lists the seeded Open folder handler with its shell32 strings.
+            Dim Box As ListBoxEx = HandlerList(frm)
+            Assert.Equal("Open folder to view files", CType(Box.Items(0), ListBoxExItem).Text)
+            Assert.Equal("Windows Explorer", CType(Box.Items(0), ListBoxExItem).Text2)
+
+            frm.cTab.SelectedIndex = _EventHandlers.DVD
+            Dim Item As ListBoxExItem = Assert.Single(Box.Items.Cast(Of ListBoxExItem))
+            Assert.Equal("TestPlayDVD", Item.EventHandlerName)
+            Assert.Equal("Play DVD with Test", Item.Text)
+            Assert.Equal("Test Player", Item.Text2)
+        End Using
+    End Sub
+
+    <Fact>
+    Sub EditingAnAutorunEntryRenamesItAndSetsItsValue()
+        Dim Run As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
+        Run.SetValue("TestEntry", "%SystemRoot%\old.exe", RegistryValueKind.ExpandString)
+        Using frm As frmMain = ShowMain()
+            frm.ShowNormalPanel(_Panels.Autorun)
+            Dim Node As TreeNode = frm.TV.Nodes(2).Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "TestEntry")
+            frm.TV.SelectedNode = Node
+
+            AnswerDialog(Of frmEditReg)(Sub(dlg)
+                                            Assert.Equal("%SystemRoot%\old.exe", dlg.TextBox2.Text)
+                                            dlg.TextBox1.Text = "Renamed"
+                                            dlg.TextBox2.Text = "%SystemRoot%\new.exe"
+                                            dlg.cmdApply.PerformClick()
+                                        End Sub)
+            frm.Regkey_Edit()
+
+            Assert.Equal("Renamed", Node.Text)
+            Assert.Null(Run.GetValue("TestEntry"))
+            Assert.Equal(RegistryValueKind.ExpandString, Run.GetValueKind("Renamed"))
+            Assert.Equal("%SystemRoot%\new.exe", Run.GetValue("Renamed", "", RegistryValueOptions.DoNotExpandEnvironmentNames))
+        End Using
+        Run.DeleteValue("Renamed", False)
+    End Sub
+
+End Class
