@@ -11,7 +11,7 @@ Public Class StartTests
                   """TestPlayDVD""=""""" & vbCrLf)
         Using frm As frmMain = ShowMain()
             ' The first tab lists the seeded Open folder handler with its shell32 strings.
-            Dim Box As ListBoxEx = HandlerList(frm)
+            Dim Box As ListBoxEx = Field(Of ListBoxEx)(frm, "Box")
             Assert.Equal("Open folder to view files", CType(Box.Items(0), ListBoxExItem).Text)
             Assert.Equal("Windows Explorer", CType(Box.Items(0), ListBoxExItem).Text2)
 

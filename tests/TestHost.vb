@@ -12,6 +12,11 @@ Imports Autoplay_Repair
 Module TestHost
 
     ''' <summary>
+    ''' Message boxes answered by AnswerMsgBox so far.
+    ''' </summary>
+    Public MsgBoxesAnswered As Integer
+
+    ''' <summary>
     ''' Imports .reg text with the regedit stand-in, the way the program restores a backup.
     ''' </summary>
     Sub ImportReg(ByVal RegText As String)
@@ -33,18 +38,29 @@ Module TestHost
         Return frm
     End Function
 
-    Function HandlerList(ByVal frm As frmMain) As ListBoxEx
-        Return CType(GetType(frmMain).GetField("Box", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), ListBoxEx)
+    ''' <summary>
+    ''' A private member of the main window, such as the handler list Box.
+    ''' </summary>
+    Function Field(Of T)(ByVal frm As frmMain, ByVal Name As String) As T
+        Return CType(GetType(frmMain).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), T)
     End Function
 
     ''' <summary>
-    ''' Answers the next dialog of type T once it is open, from inside its modal loop.
+    ''' Calls a private event handler of the main window.
     ''' </summary>
-    Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T))
+    Sub Raise(ByVal frm As frmMain, ByVal Name As String, ByVal e As EventArgs)
+        GetType(frmMain).GetMethod(Name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, New Object() {frm, e})
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next dialog of type T (of the named type, when given) once it is open, from
+    ''' inside its modal loop.
+    ''' </summary>
+    Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing)
         Dim Timer As New Timer With {.Interval = 100}
         AddHandler Timer.Tick, Sub()
                                    For Each Open As Form In Application.OpenForms
-                                       If TypeOf Open Is T AndAlso Open.Visible Then
+                                       If TypeOf Open Is T AndAlso Open.Visible AndAlso (TypeName Is Nothing OrElse Open.GetType().Name = TypeName) Then
                                            Timer.Stop()
                                            Answer(CType(Open, T))
                                            Exit For
@@ -52,6 +68,18 @@ Module TestHost
                                    Next
                                End Sub
         Timer.Start()
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the button with this text in the next message box.
+    ''' </summary>
+    Sub AnswerMsgBox(ByVal ButtonText As String)
+        AnswerDialog(Of Form)(Sub(Box)
+                                  MsgBoxesAnswered += 1
+                                  For Each Control As Control In Box.Controls
+                                      If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
+                                  Next
+                              End Sub, "MessageBoxForm")
     End Sub
 
 End Module

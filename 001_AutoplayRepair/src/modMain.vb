@@ -311,7 +311,8 @@ Public Module modMain
     ''' Turns a command line into a program path. Quotes are removed first. A bare name is looked up
     ''' in the System folder and then in its parent. Otherwise the words are joined one at a time
     ''' until a file exists. If nothing matches, an existing directory gets a trailing "\" and any
-    ''' other string comes back unquoted but otherwise unchanged.
+    ''' other string comes back unquoted but otherwise unchanged. With ReturnArguments, what follows
+    ''' the program path found is returned instead, and "" when none was found.
     ''' </summary>
     Public Function getappstring(ByVal commandstring As String, Optional ByVal ReturnArguments As Boolean = False) As String
         Dim arInfo() As String
@@ -335,6 +336,7 @@ Public Module modMain
 
             For Each path As String In arpath
                 If System.IO.File.Exists(path & ("\") & c) Then
+                    If ReturnArguments Then Return commandstring.Substring(c.Length).Trim()
                     Return path & ("\") & c
                 End If
             Next
@@ -349,6 +351,7 @@ Public Module modMain
                 ' Files\App\app.exe", and returns the first one that exists.
                 apppath = String.Join(Chr(32), arInfo, 0, i + 1)
                 If System.IO.File.Exists(apppath) Then
+                    If ReturnArguments Then Return commandstring.Substring(apppath.Length).Trim()
                     Return apppath
                 End If
             Next
@@ -363,6 +366,7 @@ Public Module modMain
             End If
         End If
 
+        If ReturnArguments Then Return ""
         Return commandstring
     End Function
 
