@@ -48,4 +48,23 @@ Public Class StartTests
         Run.DeleteValue("Renamed", False)
     End Sub
 
+    <Fact>
+    Sub EscapeEndsTheProgram()
+        ' The program itself, started alone; its window is the one that was not there before.
+        Dim Before As String() = Shell2("xdotool search --name ""^Autoplay Repair$""").Split(ChrW(10))
+        Dim Program As Process = Process.Start("mono", """" & GetType(frmMain).Assembly.Location & """")
+        Dim Window As String = Nothing
+        WaitFor(Function()
+                    Window = Shell2("xdotool search --onlyvisible --name ""^Autoplay Repair$""").Split(ChrW(10)).Except(Before).FirstOrDefault()
+                    Return Window <> ""
+                End Function)
+        Shell2("xdotool windowfocus " & Window & " key Escape")
+        Try
+            Assert.True(Program.WaitForExit(10000))
+            Assert.Equal(0, Program.ExitCode)
+        Finally
+            If Not Program.HasExited Then Program.Kill()
+        End Try
+    End Sub
+
 End Class

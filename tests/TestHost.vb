@@ -17,12 +17,14 @@ Module TestHost
     Public MsgBoxesAnswered As Integer
 
     ''' <summary>
-    ''' Imports .reg text with the regedit stand-in, the way the program restores a backup.
+    ''' Imports .reg text with the regedit stand-in. It imports here, in the test's process: Mono
+    ''' keeps the registry keys a process has read in memory, and would not see another process's
+    ''' writes to them.
     ''' </summary>
     Sub ImportReg(ByVal RegText As String)
         Dim RegFile As String = Path.GetTempFileName() & ".reg"
         File.WriteAllText(RegFile, "Windows Registry Editor Version 5.00" & vbCrLf & vbCrLf & RegText)
-        Shell(RegEditPath & " /s """ & RegFile & """", AppWinStyle.Hide, True)
+        Regedit.modRegedit.ImportFile(RegFile)
         File.Delete(RegFile)
     End Sub
 
@@ -33,6 +35,8 @@ Module TestHost
         LoadSettings()
         ConfigAllowAutoUpdate = False
         Dim frm As New frmMain
+        ' Main puts the handler list on its panel.
+        frm.panel_autoplay.Controls.Add(Field(Of ListBoxEx)(frm, "Box"))
         frm.Show()
         Application.DoEvents()
         Return frm
@@ -44,6 +48,15 @@ Module TestHost
     Function Field(Of T)(ByVal frm As frmMain, ByVal Name As String) As T
         Return CType(GetType(frmMain).GetField(Name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), T)
     End Function
+
+    ''' <summary>
+    ''' Presses a key in a control, as the window system delivers it.
+    ''' </summary>
+    Sub PressKey(ByVal Target As Control, ByVal Key As Keys)
+        Dim KeyDown As Message = Message.Create(Target.Handle, &H100, New IntPtr(Key), IntPtr.Zero)
+        Dim Args As Object() = {KeyDown}
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Target, Args)
+    End Sub
 
     ''' <summary>
     ''' Calls a private event handler of the main window.
@@ -80,6 +93,33 @@ Module TestHost
                                       If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
                                   Next
                               End Sub, "MessageBoxForm")
+    End Sub
+
+End Module
+
+Module Waiting
+
+    ''' <summary>
+    ''' Runs a command line and returns what it printed.
+    ''' </summary>
+    Function Shell2(ByVal CommandLine As String) As String
+        Dim Info As New ProcessStartInfo("/bin/sh", "-c '" & CommandLine & "'") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using Command As Process = Process.Start(Info)
+            Dim Output As String = Command.StandardOutput.ReadToEnd()
+            Command.WaitForExit()
+            Return Output.Trim()
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Keeps the window working until the condition holds, ten seconds at most.
+    ''' </summary>
+    Sub WaitFor(ByVal Condition As Func(Of Boolean))
+        Dim Until As Date = Now.AddSeconds(10)
+        Do Until Condition() OrElse Now > Until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
     End Sub
 
 End Module

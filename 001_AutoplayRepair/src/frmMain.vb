@@ -541,10 +541,12 @@ Public Class frmMain
         Dim Handlers() As String                                        ' handlers in catagory 
 
         ' A category that is missing from the registry shows an empty list instead of failing.
-        If Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" & CatagoryName & "\", True) Is Nothing Then
+        ' Every routine opens a category key by one name, without a trailing "\": Mono's registry
+        ' keeps the values of the two spellings apart.
+        If Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" & CatagoryName, True) Is Nothing Then
             Handlers = New String() {}
         Else
-            Handlers = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" & CatagoryName & "\", True).GetValueNames
+            Handlers = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" & CatagoryName, True).GetValueNames
         End If
         Box.BeginUpdate()
         Box.Items.Clear()
@@ -886,7 +888,7 @@ Public Class frmMain
     ''' </summary>
     Sub Sendto(ByVal EventhandlerIndex As _EventHandlers, ByVal HandlerName As String)
         Dim Category As String = GetHandlerCategoryKeyName(EventhandlerIndex)
-        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + Category + "\", True).SetValue(HandlerName, "")
+        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + Category, True).SetValue(HandlerName, "")
         ' "" muss festhleten werden, da (Standard)-Eintrag nur als "" funktioniert.
     End Sub
 
@@ -1092,7 +1094,7 @@ Public Class frmMain
                     MergebackupFiles(BkFileList, "Deleted_Handler_" & CreateHashFromString(TempStr0) & ".reg")
                 Else
                     Try
-                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + TempStr1 + "\", True).DeleteValue(TempStr0, False)
+                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + TempStr1, True).DeleteValue(TempStr0, False)
                     Catch ex As Exception
                         ShowErrorMsg(ex)
                     End Try

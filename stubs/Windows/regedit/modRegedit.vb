@@ -7,7 +7,7 @@ Imports System.IO
 Imports System.Text
 Imports Microsoft.Win32
 
-Module modRegedit
+Public Module modRegedit
 
     Function Main() As Integer
         Dim Args As String = Command().Replace("""", "").Trim()
