@@ -2391,9 +2391,9 @@ Public Class frmMain
             IO.Directory.CreateDirectory(Application.StartupPath + "\Backups")
             For Each key As Microsoft.Win32.RegistryKey In Keys
 
-                ' Keys with neither values nor subkeys are skipped, and no file is written for
-                ' them.
-                If Not key.ValueCount = 0 Or Not key.SubKeyCount = 0 Then
+                ' Missing keys, such as Software\APR\DeletedEntries, and keys with neither values nor
+                ' subkeys are skipped, and no file is written for them.
+                If key IsNot Nothing AndAlso (Not key.ValueCount = 0 Or Not key.SubKeyCount = 0) Then
                     ERegKey = key.Name
                     Select Case ERegKey.Split("\").GetValue(0)
                         Case "HKEY_LOCAL_MACHINE"

@@ -116,11 +116,14 @@ Public Module modRegedit
                 DeleteKey(Line.Substring(2, Line.Length - 3))
                 Key = Nothing
             ElseIf Line.StartsWith("[") AndAlso Line.EndsWith("]") Then
+                ' Each key is written to the store before the next, as regedit writes through.
+                If Key IsNot Nothing Then Key.Flush()
                 Key = OpenKey(Line.Substring(1, Line.Length - 2), True)
             ElseIf Key IsNot Nothing AndAlso (Line.StartsWith("""") OrElse Line.StartsWith("@")) Then
                 SetValue(Key, Line)
             End If
         Next
+        If Key IsNot Nothing Then Key.Flush()
     End Sub
 
     Sub DeleteKey(ByVal KeyPath As String)
