@@ -3,4 +3,4 @@
 # README.md). Build first with ./build.sh.
 here=$(cd "$(dirname "$0")" && pwd)
 . "$here/stubs/env.sh"
-exec mono "$here/001_AutoplayRepair/src/bin/Debug/net48/AutoplayRepair.exe" "$@"
+exec mono "$here/001_AutoplayRepair/src/bin/Debug/AutoplayRepair.exe" "$@"

@@ -8,4 +8,4 @@ trap 'rm -rf "$store"' EXIT
 export HOME="$store/home" MONO_REGISTRY_PATH="$store/machine"
 mkdir -p "$HOME" "$MONO_REGISTRY_PATH"
 . "$here/stubs/env.sh"
-xvfb-run -a mono "$here/tests/bin/Debug/net48/AutoplayRepair.Tests.exe" -noColor
+xvfb-run -a mono "$here/tests/bin/Debug/AutoplayRepair.Tests.exe" -noColor

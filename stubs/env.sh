@@ -5,6 +5,8 @@ export MONO_IOMAP=all
 export SystemRoot="$here/stubs/Windows"
 export PATH="$SystemRoot:$PATH"
 export LD_LIBRARY_PATH="$here/stubs/win32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"
+# The update server stand-in listens here (see README.md); the programs reach it as their proxy.
+export http_proxy="http://127.0.0.1:${APR_UPDATE_PORT:-8411}"
 
 probe=$(mktemp -d)
 if ! mono "$SystemRoot/regedit.exe" /e "$probe/probe.reg" "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers" 2>/dev/null; then

@@ -6,8 +6,7 @@ Public Class BackupTests
     Implements IDisposable
 
     ReadOnly Backups As String = Application.StartupPath & "\Backups"
-    ReadOnly Recorders As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
-    ReadOnly SavedPath As String = Environment.GetEnvironmentVariable("PATH")
+    ReadOnly Exports As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     ReadOnly UserRun As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
     ReadOnly frm As frmMain
     ReadOnly BackupList As ListBoxEx
@@ -18,35 +17,17 @@ Public Class BackupTests
         UserRun.SetValue("BackedUp", "/bin/true --quiet")
         UserRun.Flush()
         If Directory.Exists(Backups) Then Directory.Delete(Backups, True)
-        Environment.SetEnvironmentVariable("PATH", Recorders & ":" & SavedPath)
         frm = ShowMain()
         BackupList = Field(Of ListBoxEx)(frm, "Box_Backup")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         frm.Dispose()
-        Environment.SetEnvironmentVariable("PATH", SavedPath)
         UserRun.DeleteValue("BackedUp", False)
         UserRun.Flush()
-        Directory.Delete(Recorders, True)
+        Directory.Delete(Exports, True)
         If Directory.Exists(Backups) Then Directory.Delete(Backups, True)
     End Sub
-
-    ''' <summary>
-    ''' Puts a program of this name on PATH, before the stand-ins, that records its arguments, and
-    ''' returns what it recorded once it has run.
-    ''' </summary>
-    Function Recorded(ByVal Name As String, ByVal Job As Action) As String
-        Dim Log As String = Path.Combine(Recorders, Name & ".log")
-        File.WriteAllText(Path.Combine(Recorders, Name), "#!/bin/sh" & vbLf & "echo ""$*"" > """ & Log & ".part"" && mv """ & Log & ".part"" """ & Log & """" & vbLf)
-        Shell2("chmod +x " & Path.Combine(Recorders, Name))
-        Job()
-        WaitFor(Function() File.Exists(Log))
-        File.Delete(Path.Combine(Recorders, Name))
-        Dim Text As String = File.ReadAllText(Log).Trim()
-        File.Delete(Log)
-        Return Text
-    End Function
 
     Function CreateAutorunBackup() As String
         Dim Asked As Integer = MsgBoxesAnswered
@@ -60,7 +41,7 @@ Public Class BackupTests
     ''' The HKEY_CURRENT_USER Run key as the store on disk holds it, exported by another process.
     ''' </summary>
     Function RunKeyOnDisk() As String
-        Dim Export As String = Path.Combine(Recorders, "run.reg")
+        Dim Export As String = Path.Combine(Exports, "run.reg")
         Shell(RegEditPath & " /e """ & Export & """ ""HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Run""", AppWinStyle.Hide, True)
         Return File.ReadAllText(Export)
     End Function
@@ -117,7 +98,7 @@ Public Class BackupTests
         BackupList.SelectedIndex = 0
         AnswerMsgBox("Yes")
         frm.RestoreBackup()
-        Dim Export As String = Path.Combine(Recorders, "autoplay.reg")
+        Dim Export As String = Path.Combine(Exports, "autoplay.reg")
         WaitFor(Function()
                     Shell(RegEditPath & " /e """ & Export & """ ""HKEY_LOCAL_MACHINE\" & AUTOPLAY & """", AppWinStyle.Hide, True)
                     Return File.ReadAllText(Export).Contains("""testrestore""=""""")

@@ -66,14 +66,15 @@ Module TestHost
     End Sub
 
     ''' <summary>
-    ''' Answers the next dialog of type T (of the named type, when given) once it is open, from
-    ''' inside its modal loop.
+    ''' Answers the next dialog of type T (of the named type, when given) that opens, from inside
+    ''' its modal loop.
     ''' </summary>
     Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing)
+        Dim Before As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
         Dim Timer As New Timer With {.Interval = 100}
         AddHandler Timer.Tick, Sub()
                                    For Each Open As Form In Application.OpenForms
-                                       If TypeOf Open Is T AndAlso Open.Visible AndAlso (TypeName Is Nothing OrElse Open.GetType().Name = TypeName) Then
+                                       If TypeOf Open Is T AndAlso Open.Visible AndAlso Not Before.Contains(Open) AndAlso (TypeName Is Nothing OrElse Open.GetType().Name = TypeName) Then
                                            Timer.Stop()
                                            Answer(CType(Open, T))
                                            Exit For
@@ -84,16 +85,59 @@ Module TestHost
     End Sub
 
     ''' <summary>
-    ''' Clicks the button with this text in the next message box.
+    ''' Clicks the button with this text in each of the next message boxes.
     ''' </summary>
-    Sub AnswerMsgBox(ByVal ButtonText As String)
-        AnswerDialog(Of Form)(Sub(Box)
-                                  MsgBoxesAnswered += 1
-                                  For Each Control As Control In Box.Controls
-                                      If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
-                                  Next
-                              End Sub, "MessageBoxForm")
+    Sub AnswerMsgBox(ByVal ButtonText As String, Optional ByVal Count As Integer = 1)
+        Dim Answered As New List(Of Form)
+        Dim Timer As New Timer With {.Interval = 100}
+        AddHandler Timer.Tick, Sub()
+                                   For Each Box As Form In Application.OpenForms
+                                       If Box.GetType().Name = "MessageBoxForm" AndAlso Box.Visible AndAlso Not Answered.Contains(Box) Then
+                                           Answered.Add(Box)
+                                           MsgBoxesAnswered += 1
+                                           If Answered.Count = Count Then Timer.Stop()
+                                           For Each Control As Control In Box.Controls
+                                               If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
+                                           Next
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        Timer.Start()
     End Sub
+
+    ''' <summary>
+    ''' Runs the program's Main, which shows the window and waits until Answer has closed it.
+    ''' </summary>
+    Sub RunMain(ByVal Answer As Action(Of frmMain))
+        AnswerDialog(Of frmMain)(Sub(frm)
+                                     Answer(frm)
+                                     frm.Close()
+                                 End Sub)
+        ' Main runs once in a process: the single-instance mutex of an earlier run is let go first.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
+        frmMain.Main()
+    End Sub
+
+    ReadOnly Recorders As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+
+    ''' <summary>
+    ''' Puts a program of this name on PATH, before the stand-ins, that records its arguments, and
+    ''' returns what it recorded once the job has run it.
+    ''' </summary>
+    Function Recorded(ByVal Name As String, ByVal Job As Action) As String
+        Dim Log As String = Path.Combine(Recorders, Name & ".log")
+        If Not Environment.GetEnvironmentVariable("PATH").StartsWith(Recorders) Then Environment.SetEnvironmentVariable("PATH", Recorders & ":" & Environment.GetEnvironmentVariable("PATH"))
+        File.WriteAllText(Path.Combine(Recorders, Name), "#!/bin/sh" & vbLf & "printf ""%s\n"" ""$*"" > """ & Log & ".part"" && mv """ & Log & ".part"" """ & Log & """" & vbLf)
+        Shell2("chmod +x " & Path.Combine(Recorders, Name))
+        Job()
+        WaitFor(Function() File.Exists(Log))
+        File.Delete(Path.Combine(Recorders, Name))
+        Dim Text As String = File.ReadAllText(Log).Trim()
+        File.Delete(Log)
+        Return Text
+    End Function
 
 End Module
 
