@@ -156,10 +156,10 @@ Module Waiting
     End Function
 
     ''' <summary>
-    ''' Keeps the window working until the condition holds, ten seconds at most.
+    ''' Keeps the window working until the condition holds, ten seconds at most by default.
     ''' </summary>
-    Sub WaitFor(ByVal Condition As Func(Of Boolean))
-        Dim Until As Date = Now.AddSeconds(10)
+    Sub WaitFor(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Integer = 10)
+        Dim Until As Date = Now.AddSeconds(Seconds)
         Do Until Condition() OrElse Now > Until
             Application.DoEvents()
             Threading.Thread.Sleep(50)

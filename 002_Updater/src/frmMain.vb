@@ -104,7 +104,7 @@ Public Class frmMain
                 Dim NewVersion As String = v.ReadLine
 
                 ShowUpdateStatus("Look up complete.")
-                If CInt(OldVersion.Trim("."c)) < CInt(NewVersion.Trim("."c)) Then
+                If CInt(OldVersion.Replace(".", "")) < CInt(NewVersion.Replace(".", "")) Then
 
                     AppActivate("Auto Updater")
                     cmdOK.Text = "Update"
@@ -149,7 +149,8 @@ Public Class frmMain
                     panel_update.Tag = SystemIcons.Information
                     ShowUpdateStatus("Download complete.")
                     cmdOK.Enabled = False
-                    Me.Hide()
+                    ' Hidden by the window's own thread: Mono deadlocks when another thread hides a form.
+                    Me.Invoke(New MethodInvoker(AddressOf Me.Hide))
                     MsgBox("Download complete. '%s' will restart now...".Replace("%s", AppName), MsgBoxStyle.Information)
 
                     Dim ProcName As String = IO.Path.GetFileNameWithoutExtension(Exec_File)

@@ -1,0 +1,135 @@
+Imports System.IO
+Imports Autoplay_Repair
+
+''' <summary>
+''' The Updater in its own process, against the update server stand-in, as UpdateApp starts it.
+''' </summary>
+Public Class UpdaterTests
+    Implements IDisposable
+
+    Const PORT As Integer = 8499
+    ReadOnly Stubs As String = Path.GetDirectoryName(Environment.GetEnvironmentVariable("SystemRoot"))
+    ' The program's folder, with a file the update replaces.
+    ReadOnly AppDir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    ' The server's folder: ~appdev/updates/apr_en.info and the update's files in ~appdev/updates/apr.
+    ReadOnly Served As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+    ReadOnly Server As Process
+
+    Public Sub New()
+        For Each Name As String In {"AutoplayRepair.exe", "Updater.exe"}
+            File.Copy(Path.Combine(Application.StartupPath, Name), Path.Combine(AppDir, Name))
+        Next
+        Directory.CreateDirectory(Path.Combine(AppDir, "Lang"))
+        File.Copy(Application.StartupPath & "\Lang\English.xml", Path.Combine(AppDir, "Lang", "English.xml"))
+        File.WriteAllText(Path.Combine(AppDir, "Readme.txt"), "old")
+        Directory.CreateDirectory(Path.Combine(Served, "~appdev", "updates", "apr"))
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+        Server = Process.Start("python3", """" & Path.Combine(Stubs, "update-server", "server.py") & """ " & PORT & " """ & Served & """")
+        Threading.Thread.Sleep(1000)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Shell2("pkill -f " & AppDir)
+        Server.Kill()
+        Directory.Delete(AppDir, True)
+        Directory.Delete(Served, True)
+    End Sub
+
+    Sub Publish(ByVal Info As String)
+        File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr_en.info"), Info)
+    End Sub
+
+    ''' <summary>
+    ''' Starts Updater.exe with the twelve fields UpdateApp passes.
+    ''' </summary>
+    Function StartUpdater(ByVal SilentUpdate As Integer) As Process
+        Dim Fields As String = "http://updates.vendor.example/~appdev/*updates/apr_en.info*updates/apr/*" & AppDir & "\*Autoplay Repair*" &
+                               AppDir & "\Updates\*" & AppDir & "/AutoplayRepair.exe*2.2.2*0*" & SilentUpdate & "*"
+        Return Process.GetProcessById(Shell(AppDir & "\Updater.exe *" & Fields, AppWinStyle.NormalFocus))
+    End Function
+
+    Function Windows(ByVal Title As String) As String()
+        Return Shell2("xdotool search --onlyvisible --name ""^" & Title & "$""").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    ''' <summary>
+    ''' Presses Return in the window with this title once it is shown, which answers its default
+    ''' button.
+    ''' </summary>
+    Sub PressReturn(ByVal Title As String, Optional ByVal Settle As Integer = 500)
+        Dim Shown As String() = {}
+        WaitFor(Function()
+                    Shown = Windows(Title)
+                    Return Shown.Length > 0
+                End Function, 30)
+        Threading.Thread.Sleep(Settle)
+        ' A key sent before the window takes input is lost, so it is sent until the window goes.
+        WaitFor(Function()
+                    Shell2("xdotool windowfocus " & Shown(0) & " key Return")
+                    Threading.Thread.Sleep(1000)
+                    Return Not Windows(Title).Contains(Shown(0))
+                End Function)
+    End Sub
+
+    Function Ends(ByVal Updater As Process) As Boolean
+        Return Updater.WaitForExit(15000)
+    End Function
+
+    <Fact>
+    Sub TheSilentCheckAtStartShowsAndInstallsANewerVersion()
+        Publish("2.2.3" & vbLf & "Better icons." & vbLf)
+        File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Readme.txt"), "new")
+        ' The program's own start, where "Check for Updates on start up" is on by default.
+        Dim Program As Process = Process.Start("mono", """" & AppDir & "/AutoplayRepair.exe""")
+        ' The silent check's window is there, unseen, from the start: Return is pressed once the
+        ' check has had time to ask.
+        PressReturn("Auto Updater", 3000)
+        PressReturn("Updater")
+        WaitFor(Function() File.ReadAllText(Path.Combine(AppDir, "Readme.txt")) = "new" AndAlso Not Directory.Exists(Path.Combine(AppDir, "Updates")))
+        Assert.Equal("new", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+        Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+        ' The program was started again (this host can't find the old one by name to end it).
+        WaitFor(Function() Shell2("pgrep -fc " & AppDir & "/AutoplayRepair.ex[e]$") = "2")
+        Assert.Equal("2", Shell2("pgrep -fc " & AppDir & "/AutoplayRepair.ex[e]$"))
+    End Sub
+
+    <Fact>
+    Sub TheSilentCheckShowsNothingWhenUpToDateOrOnAnError()
+        Publish("2.2.2" & vbLf & "This version." & vbLf)
+        Assert.True(Ends(StartUpdater(1)))
+        File.Delete(Path.Combine(Served, "~appdev", "updates", "apr_en.info"))
+        Assert.True(Ends(StartUpdater(1)))
+        Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+    End Sub
+
+    <Fact>
+    Sub CheckForUpdatesAsksFirstAndSaysWhenUpToDate()
+        Publish("2.2.2" & vbLf & "This version." & vbLf)
+        Dim Updater As Process = StartUpdater(0)
+        PressReturn("Updater")
+        ' Up to date, it waits for Close.
+        Assert.False(Updater.WaitForExit(3000))
+        PressReturn("Auto Updater")
+        Assert.True(Ends(Updater))
+        Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+    End Sub
+
+    <Fact>
+    Sub AServerWithoutTheInfoFileEndsTheUpdateWithNothingReplaced()
+        File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Readme.txt"), "new")
+        Dim Updater As Process = StartUpdater(0)
+        PressReturn("Updater")
+        Assert.True(Ends(Updater))
+        Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+        Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+    End Sub
+
+    <Fact>
+    Sub StartedAloneItSaysItCanNotRunSeparatelyAndWrongFieldsEndIt()
+        Dim Alone As Process = Process.GetProcessById(Shell(AppDir & "\Updater.exe", AppWinStyle.NormalFocus))
+        PressReturn("Updater")
+        Assert.True(Ends(Alone))
+        Assert.True(Ends(Process.GetProcessById(Shell(AppDir & "\Updater.exe *one*two", AppWinStyle.NormalFocus))))
+    End Sub
+
+End Class
