@@ -56,14 +56,19 @@ Public Class UpdaterTests
     ''' Presses Return in the window with this title once it is shown, which answers its default
     ''' button.
     ''' </summary>
-    Sub PressReturn(ByVal Title As String, Optional ByVal Settle As Integer = 500)
+    Sub PressReturn(ByVal Title As String, Optional ByVal Settle As Integer = 500, Optional ByVal Once As Boolean = False)
         Dim Shown As String() = {}
         WaitFor(Function()
                     Shown = Windows(Title)
                     Return Shown.Length > 0
                 End Function, 30)
         Threading.Thread.Sleep(Settle)
-        ' A key sent before the window takes input is lost, so it is sent until the window goes.
+        ' A key sent before the window takes input is lost, so it is sent until the window goes,
+        ' unless the window stays after it.
+        If Once Then
+            Shell2("xdotool windowfocus " & Shown(0) & " key Return")
+            Exit Sub
+        End If
         WaitFor(Function()
                     Shell2("xdotool windowfocus " & Shown(0) & " key Return")
                     Threading.Thread.Sleep(1000)
@@ -112,6 +117,34 @@ Public Class UpdaterTests
         PressReturn("Auto Updater")
         Assert.True(Ends(Updater))
         Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+    End Sub
+
+    <Fact>
+    Sub CancelWhileDownloadingEndsTheUpdateWithNothingReplaced()
+        Publish("2.2.3" & vbLf & "Better icons." & vbLf)
+        File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Readme.txt"), "new")
+        ' The same server, slowed down for the update's files so that there is time to cancel.
+        Dim Slow As String = Path.Combine(Served, "slow.py")
+        File.WriteAllText(Slow, "import functools, http.server, sys, time" & vbLf & "sys.path.insert(0, sys.argv[3])" & vbLf & "import server" & vbLf &
+                          "class Slow(server.Handler):" & vbLf & "    def do_GET(self):" & vbLf &
+                          "        if '/apr/' in self.path: time.sleep(5)" & vbLf & "        super().do_GET()" & vbLf &
+                          "http.server.ThreadingHTTPServer(('127.0.0.1', int(sys.argv[1])), functools.partial(Slow, directory=sys.argv[2])).serve_forever()" & vbLf)
+        Dim SlowServer As Process = Process.Start("python3", """" & Slow & """ " & (PORT + 1) & " """ & Served & """ """ & Path.Combine(Stubs, "update-server") & """")
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & (PORT + 1))
+        Try
+            Threading.Thread.Sleep(1000)
+            Dim Updater As Process = StartUpdater(0)
+            PressReturn("Updater")
+            PressReturn("Auto Updater", 3000, Once:=True)
+            ' Downloading now: the same button cancels.
+            PressReturn("Auto Updater", 1000)
+            Assert.True(Ends(Updater))
+            Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+            Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+        Finally
+            SlowServer.Kill()
+            Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+        End Try
     End Sub
 
     <Fact>
