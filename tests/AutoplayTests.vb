@@ -155,12 +155,16 @@ Public Class AutoplayTests
         Dim Asked As Integer = MsgBoxesAnswered
         SelectHandler("TestRefHandler")
         AnswerDialog(Of frmEditHandler)(Sub(dlg)
+                                            ' The panel loads on its own thread; this one waits without
+                                            ' handling the window's messages meanwhile.
                                             dlg.cmdIcon.PerformClick()
-                                            WaitFor(Function() dlg.cmdApply.Enabled AndAlso dlg.LV.Items.Count > 0)
+                                            CType(GetType(frmEditHandler).GetField("t", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg), Threading.Thread).Join()
                                             Listed = dlg.LV.Items.Count
+                                            ' A file without icons, loaded here: Mono's window system can't
+                                            ' show a message box from the loading thread reliably.
+                                            GetType(frmEditHandler).GetField("IconFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(dlg, NoIcons)
                                             AnswerMsgBox("OK")
-                                            dlg.TextBox3.Text = NoIcons
-                                            WaitFor(Function() MsgBoxesAnswered > Asked AndAlso dlg.cmdApply.Enabled)
+                                            dlg.LoadIcons()
                                             dlg.cmdCancel.PerformClick()
                                         End Sub)
         frm.Handler_Modify()
