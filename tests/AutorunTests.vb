@@ -82,6 +82,18 @@ Public Class AutorunTests
     End Sub
 
     <Fact>
+    Sub DoubleClickOnAKeyAddsTheChosenProgram()
+        frm.TV.SelectedNode = frm.TV.Nodes(2)
+        AnswerDialog(Of Form)(Sub(Dialog)
+                                  Dialog.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle <> ComboBoxStyle.DropDownList).Text = Tool
+                                  Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                              End Sub, "DialogForm")
+        Raise(frm, "TV_DoubleClick", EventArgs.Empty)
+        Assert.Equal(Tool, UserRun.GetValue("tool"))
+        Assert.Contains("tool", frm.TV.Nodes(2).Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+    End Sub
+
+    <Fact>
     Sub DeleteAsksThenRemovesTheEntry()
         frm.TV.SelectedNode = Entry(2, "ToolWithArgs")
         AnswerMsgBox("Yes")
