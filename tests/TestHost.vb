@@ -66,16 +66,19 @@ Module TestHost
     End Sub
 
     ''' <summary>
-    ''' Answers the next dialog of type T (of the named type, when given) that opens, from inside
+    ''' Answers the next dialogs of type T (of the named type, when given) that open, from inside
     ''' its modal loop.
     ''' </summary>
-    Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing)
+    Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing, Optional ByVal Count As Integer = 1)
         Dim Before As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
         Dim Timer As New Timer With {.Interval = 100}
         AddHandler Timer.Tick, Sub()
                                    For Each Open As Form In Application.OpenForms
                                        If TypeOf Open Is T AndAlso Open.Visible AndAlso Not Before.Contains(Open) AndAlso (TypeName Is Nothing OrElse Open.GetType().Name = TypeName) Then
-                                           Timer.Stop()
+                                           ' Each dialog is answered once.
+                                           Before.Add(Open)
+                                           Count -= 1
+                                           If Count = 0 Then Timer.Stop()
                                            Answer(CType(Open, T))
                                            Exit For
                                        End If
@@ -88,22 +91,12 @@ Module TestHost
     ''' Clicks the button with this text in each of the next message boxes.
     ''' </summary>
     Sub AnswerMsgBox(ByVal ButtonText As String, Optional ByVal Count As Integer = 1)
-        Dim Answered As New List(Of Form)
-        Dim Timer As New Timer With {.Interval = 100}
-        AddHandler Timer.Tick, Sub()
-                                   For Each Box As Form In Application.OpenForms
-                                       If Box.GetType().Name = "MessageBoxForm" AndAlso Box.Visible AndAlso Not Answered.Contains(Box) Then
-                                           Answered.Add(Box)
-                                           MsgBoxesAnswered += 1
-                                           If Answered.Count = Count Then Timer.Stop()
-                                           For Each Control As Control In Box.Controls
-                                               If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
-                                           Next
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        Timer.Start()
+        AnswerDialog(Of Form)(Sub(Box)
+                                  MsgBoxesAnswered += 1
+                                  For Each Control As Control In Box.Controls
+                                      If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
+                                  Next
+                              End Sub, "MessageBoxForm", Count)
     End Sub
 
     ''' <summary>
