@@ -43,9 +43,12 @@ Public Class AutorunTests
         Assert.True(Entry(2, "ToolWithArgs").ImageIndex >= 5)
         Assert.Equal(0, Entry(1, "MissingTool").ImageIndex)
 
+        ' F5 reads the keys again, and the selected entry stays selected.
+        UserRun.SetValue("AddedMeanwhile", Tool)
         frm.TV.SelectedNode = Entry(2, "Parked")
-        frm.GetAutoRunEntries()
+        PressKey(frm.TV, Keys.F5)
         Assert.Equal("Parked", frm.TV.SelectedNode.Text)
+        Assert.True(Entry(2, "AddedMeanwhile").Checked)
     End Sub
 
     <Fact>
