@@ -7,6 +7,6 @@ for name in libuser32.so libUser32.so libkernel32.so; do
     ln -sf libshell32.so "$here/stubs/win32/$name"
 done
 dotnet build "$here/stubs/Windows/regedit/regedit.vbproj"
+dotnet build "$here/tests/AutoplayRepair.Tests.vbproj"
 # Shell finds a program on PATH only when it may be executed.
 chmod +x "$here/stubs/Windows/regedit.exe"
-dotnet build "$here/tests/AutoplayRepair.Tests.vbproj"

@@ -38,12 +38,16 @@ Public Class BackupTests
     End Function
 
     ''' <summary>
-    ''' The HKEY_CURRENT_USER Run key as the store on disk holds it, exported by another process.
+    ''' A key as the store on disk holds it, exported by another process.
     ''' </summary>
-    Function RunKeyOnDisk() As String
-        Dim Export As String = Path.Combine(Exports, "run.reg")
-        Shell(RegEditPath & " /e """ & Export & """ ""HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Run""", AppWinStyle.Hide, True)
+    Function KeyOnDisk(ByVal KeyName As String) As String
+        Dim Export As String = Path.Combine(Exports, "key.reg")
+        Shell(RegEditPath & " /e """ & Export & """ """ & KeyName & """", AppWinStyle.Hide, True)
         Return File.ReadAllText(Export)
+    End Function
+
+    Function RunKeyOnDisk() As String
+        Return KeyOnDisk("HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Run")
     End Function
 
     <Fact>
@@ -98,16 +102,11 @@ Public Class BackupTests
         BackupList.SelectedIndex = 0
         AnswerMsgBox("Yes")
         frm.RestoreBackup()
-        Dim Export As String = Path.Combine(Exports, "autoplay.reg")
-        WaitFor(Function()
-                    Shell(RegEditPath & " /e """ & Export & """ ""HKEY_LOCAL_MACHINE\" & AUTOPLAY & """", AppWinStyle.Hide, True)
-                    Return File.ReadAllText(Export).Contains("""testrestore""=""""")
-                End Function)
-        Dim Text As String = File.ReadAllText(Export)
+        WaitFor(Function() KeyOnDisk("HKEY_LOCAL_MACHINE\" & AUTOPLAY).Contains("""testrestore""="""""))
+        Dim Text As String = KeyOnDisk("HKEY_LOCAL_MACHINE\" & AUTOPLAY)
         Assert.Contains("""testrestore""=""""", Text)
         Assert.Contains("handlers\testrestore]" & vbCrLf & """Action""=""Restore me""", Text)
-        Shell(RegEditPath & " /e """ & Export & """ ""HKEY_LOCAL_MACHINE\SOFTWARE\Classes\TestRestoreProgID""", AppWinStyle.Hide, True)
-        Assert.Contains("shell\go\command]" & vbCrLf & "@=""player""", File.ReadAllText(Export))
+        Assert.Contains("shell\go\command]" & vbCrLf & "@=""player""", KeyOnDisk("HKEY_LOCAL_MACHINE\SOFTWARE\Classes\TestRestoreProgID"))
         ImportReg("[-HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\testrestore]" & vbCrLf & "[-HKEY_LOCAL_MACHINE\SOFTWARE\Classes\TestRestoreProgID]" & vbCrLf)
     End Sub
 
