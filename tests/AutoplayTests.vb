@@ -16,15 +16,14 @@ Public Class AutoplayTests
     Public Sub New()
         File.WriteAllText(Player, "")
         ' A third-party handler in two categories whose action is a shell32 reference, and one that
-        ' no category names. Names the code compares with subkey names are lower case, as this
-        ' host's registry returns them.
+        ' no category names. This host's registry gives key names in lower case.
         ImportReg("[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\TestRefHandler]" & vbCrLf &
                   """Action""=""@%SystemRoot%\\system32\\shell32.dll,-17170""" & vbCrLf &
                   """Provider""=""Test Provider""" & vbCrLf &
                   """InvokeProgID""=""TestProgID""" & vbCrLf & """InvokeVerb""=""play""" & vbCrLf & vbCrLf &
                   "[HKEY_LOCAL_MACHINE\SOFTWARE\Classes\TestProgID\shell\play\command]" & vbCrLf &
                   "@=""\""" & Player.Replace("\", "\\") & "\"" \""%L\""""" & vbCrLf & vbCrLf &
-                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\testunused]" & vbCrLf &
+                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\TestUnused]" & vbCrLf &
                   """Action""=""Unused action""" & vbCrLf & """Provider""=""Nobody""" & vbCrLf & vbCrLf &
                   "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayMusicFilesOnArrival]" & vbCrLf & """TestRefHandler""=""""" & vbCrLf & vbCrLf &
                   "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayVideoFilesOnArrival]" & vbCrLf & """TestRefHandler""=""""" & vbCrLf)
@@ -60,7 +59,7 @@ Public Class AutoplayTests
     End Function
 
     Sub SelectHandler(ByVal Name As String)
-        Box.SelectedIndex = Names().IndexOf(Name)
+        Box.SelectedIndex = Names().FindIndex(Function(n) String.Equals(n, Name, StringComparison.OrdinalIgnoreCase))
     End Sub
 
     Function Category(ByVal Index As _EventHandlers) As RegistryKey
@@ -82,17 +81,28 @@ Public Class AutoplayTests
         frm.GetAutoplayHandlers(_EventHandlers.MusikFiles)
         Assert.Equal("Play audio " & AutoplayHandler_Default, Items()(1).Text)
 
-        ' The last tab lists the handlers no category names. (This host's registry gives key names
-        ' in lower case, so there every handler whose name has capitals is listed too.)
+        ' The last tab lists the handlers no category names, less the four built-in prompts.
         frm.cTab.SelectedIndex = frm.cTab.TabCount - 1
-        Assert.Contains("testunused", Names())
+        Assert.Equal({"TestUnused"}, Names(), StringComparer.OrdinalIgnoreCase)
         Assert.True(Items().All(Function(i) i.UnUsed))
-        SelectHandler("testunused")
+        SelectHandler("TestUnused")
         Assert.Equal(Details_AutoplayManager_04 & " " & Details_AutoplayManager_05, frm.Panel2.Controls("desc").Text)
     End Sub
 
     <Fact>
     Sub NewHandlerWritesHandlerCategoryAndVerbAndAMissingFileWritesNothing()
+        ' Made on the Unused tab, it goes into no category.
+        frm.cTab.SelectedIndex = frm.cTab.TabCount - 1
+        AnswerDialog(Of frmEditHandler)(Sub(dlg)
+                                            dlg.TextBox1.Text = "Unused"
+                                            dlg.TextBox5.Text = Player
+                                            dlg.cmdApply.PerformClick()
+                                        End Sub)
+        frm.Handler_Add()
+        Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "EventHandlers\???"))
+        Dim Made As String = Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers").GetSubKeyNames().Single(Function(n) n.StartsWith("autoplaycustomhandler_"))
+        Assert.Contains(Made, Names(), StringComparer.OrdinalIgnoreCase)
+
         frm.cTab.SelectedIndex = _EventHandlers.DVD
         AnswerDialog(Of frmEditHandler)(Sub(dlg)
                                             dlg.TextBox1.Text = "Play with Test"
@@ -185,16 +195,22 @@ Public Class AutoplayTests
 
     <Fact>
     Sub SendToWritesTheHandlerIntoAnotherCategoryAndItLeavesTheUnusedList()
-        Dim SendTo As ContextMenu = Field(Of ContextMenu)(frm, "CM1")
+        Dim CM As ContextMenu = Field(Of ContextMenu)(frm, "CM")
+        Dim SendTo As MenuItem = CM.MenuItems("sendto")
         SelectHandler("TestRefHandler")
+        ' The submenu shows the current category checked and disabled.
+        frm.CM_OnPopup(CM, EventArgs.Empty)
+        Assert.True(SendTo.MenuItems(_EventHandlers.MusikFiles).Checked)
+        Assert.False(SendTo.MenuItems(_EventHandlers.MusikFiles).Enabled)
+        Assert.True(SendTo.MenuItems(_EventHandlers.DVD).Enabled)
         frm.CM1_OnClick(SendTo.MenuItems(_EventHandlers.DVD), EventArgs.Empty)
         Assert.Contains("TestRefHandler", Category(_EventHandlers.DVD).GetValueNames())
 
         frm.cTab.SelectedIndex = frm.cTab.TabCount - 1
-        SelectHandler("testunused")
+        SelectHandler("TestUnused")
         frm.CM1_OnClick(SendTo.MenuItems(_EventHandlers.Burn), EventArgs.Empty)
-        Assert.Contains("testunused", Category(_EventHandlers.Burn).GetValueNames())
-        Assert.DoesNotContain("testunused", Names())
+        Assert.Contains("TestUnused", Category(_EventHandlers.Burn).GetValueNames(), StringComparer.OrdinalIgnoreCase)
+        Assert.DoesNotContain("TestUnused", Names(), StringComparer.OrdinalIgnoreCase)
     End Sub
 
     <Fact>
@@ -207,49 +223,59 @@ Public Class AutoplayTests
         Assert.Equal({"MSOpenFolder"}, Names())
 
         frm.cTab.SelectedIndex = frm.cTab.TabCount - 1
-        SelectHandler("testunused")
+        SelectHandler("TestUnused")
         AnswerMsgBox("Yes")
         frm.Handler_Delete(False)
-        Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers\testunused"))
-        Dim Backup As String = Assert.Single(Directory.GetFiles(Application.StartupPath & "\Backups", "Deleted_Handler_*.reg").Where(Function(f) File.ReadAllText(f).Contains("handlers\testunused]")))
+        Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers\TestUnused"))
+        Dim Backup As String = Assert.Single(Directory.GetFiles(Application.StartupPath & "\Backups", "Deleted_Handler_*.reg").Where(Function(f) File.ReadAllText(f).ToLower().Contains("handlers\testunused]")))
         File.Delete(Backup)
     End Sub
 
     <Fact>
     Sub EraseDeletesTheHandlerFromEveryCategoryWithItsVerbAndKey()
-        ImportReg("[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\testerase]" & vbCrLf &
+        ' TestShared shares TestRefHandler's verb.
+        ImportReg("[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\TestErase]" & vbCrLf &
                   """Action""=""Erase me""" & vbCrLf & """InvokeProgID""=""TestProgID""" & vbCrLf & """InvokeVerb""=""erase""" & vbCrLf & vbCrLf &
                   "[HKEY_LOCAL_MACHINE\SOFTWARE\Classes\TestProgID\shell\erase\command]" & vbCrLf & "@=""player""" & vbCrLf & vbCrLf &
-                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayMusicFilesOnArrival]" & vbCrLf & """testerase""=""""" & vbCrLf & vbCrLf &
-                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayDVDMovieOnArrival]" & vbCrLf & """testerase""=""""" & vbCrLf)
+                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "Handlers\TestShared]" & vbCrLf &
+                  """Action""=""Shared""" & vbCrLf & """InvokeProgID""=""TestProgID""" & vbCrLf & """InvokeVerb""=""play""" & vbCrLf & vbCrLf &
+                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayMusicFilesOnArrival]" & vbCrLf & """TestErase""=""""" & vbCrLf & """TestShared""=""""" & vbCrLf & vbCrLf &
+                  "[HKEY_LOCAL_MACHINE\" & AUTOPLAY & "EventHandlers\PlayDVDMovieOnArrival]" & vbCrLf & """TestErase""=""""" & vbCrLf)
         frm.GetAutoplayHandlers(_EventHandlers.MusikFiles)
-        SelectHandler("testerase")
+        ' With no Backups folder yet, a handler whose verb stays still has its category values backed up.
+        Dim Backups As String = Application.StartupPath & "\Backups"
+        If Directory.Exists(Backups) Then Directory.Delete(Backups, True)
+        SelectHandler("TestShared")
         AnswerMsgBox("Yes")
         frm.Handler_Delete(True)
-        Assert.DoesNotContain("testerase", Category(_EventHandlers.MusikFiles).GetValueNames())
-        Assert.DoesNotContain("testerase", Category(_EventHandlers.DVD).GetValueNames())
-        Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers\testerase"))
-        Assert.Null(Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\TestProgID\shell\erase"))
-        ' The verb another handler shares stays.
         Assert.NotNull(Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\TestProgID\shell\play"))
-        Assert.DoesNotContain("testerase", Names())
+        Assert.Contains("""TestShared""=""""", File.ReadAllText(Assert.Single(Directory.GetFiles(Backups, "Deleted_Handler_*.reg"))))
+
+        SelectHandler("TestErase")
+        AnswerMsgBox("Yes")
+        frm.Handler_Delete(True)
+        Assert.DoesNotContain("TestErase", Category(_EventHandlers.MusikFiles).GetValueNames())
+        Assert.DoesNotContain("TestErase", Category(_EventHandlers.DVD).GetValueNames())
+        Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers\TestErase"))
+        Assert.Null(Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\TestProgID\shell\erase"))
+        Assert.DoesNotContain("TestErase", Names(), StringComparer.OrdinalIgnoreCase)
     End Sub
 
     <Fact>
     Sub AllowDeleteInvokeVerbKeepsASharedOrMissingVerb()
         Dim Handlers As String = AUTOPLAY & "Handlers\"
-        Dim Shared1 As RegistryKey = Registry.LocalMachine.CreateSubKey(Handlers & "testshared1")
-        Dim Shared2 As RegistryKey = Registry.LocalMachine.CreateSubKey(Handlers & "testshared2")
+        Dim Shared1 As RegistryKey = Registry.LocalMachine.CreateSubKey(Handlers & "TestShared1")
+        Dim Shared2 As RegistryKey = Registry.LocalMachine.CreateSubKey(Handlers & "TestShared2")
         For Each Key As RegistryKey In {Shared1, Shared2}
             Key.SetValue("InvokeProgID", "SharedProgID")
             Key.SetValue("InvokeVerb", "open")
         Next
-        Assert.False(frm.AllowDeleteInvokeVerb(Shared1, "testshared1"))
+        Assert.False(frm.AllowDeleteInvokeVerb(Shared1, "TestShared1"))
         Shared2.SetValue("InvokeVerb", "other")
-        Assert.True(frm.AllowDeleteInvokeVerb(Shared1, "testshared1"))
+        Assert.True(frm.AllowDeleteInvokeVerb(Shared1, "TestShared1"))
         Shared1.DeleteValue("InvokeVerb")
-        Assert.False(frm.AllowDeleteInvokeVerb(Shared1, "testshared1"))
-        Assert.False(frm.AllowDeleteInvokeVerb(Nothing, "testshared1"))
+        Assert.False(frm.AllowDeleteInvokeVerb(Shared1, "TestShared1"))
+        Assert.False(frm.AllowDeleteInvokeVerb(Nothing, "TestShared1"))
     End Sub
 
     <Fact>
@@ -273,9 +299,9 @@ Public Class AutoplayTests
 
     <Fact>
     Sub F5ReloadsTheList()
-        Category(_EventHandlers.MusikFiles).SetValue("testunused", "")
+        Category(_EventHandlers.MusikFiles).SetValue("TestUnused", "")
         PressKey(Box, Keys.F5)
-        Assert.Contains("testunused", Names())
+        Assert.Contains("TestUnused", Names(), StringComparer.OrdinalIgnoreCase)
     End Sub
 
 End Class

@@ -74,7 +74,7 @@ Public Class frmEditHandler
 
 
         'Jos ei onnistu ..
-        If EventHandlerCategoryName <> "" Then
+        If EventHandlerCategoryName <> "???" Then
             rk = Registry.LocalMachine.OpenSubKey(RegKeyEventHandlers & EventHandlerCategoryName, True)
             If rk Is Nothing Then
                 Registry.LocalMachine.CreateSubKey(RegKeyEventHandlers & EventHandlerCategoryName).SetValue(keyname, "")

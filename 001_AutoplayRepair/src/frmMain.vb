@@ -503,7 +503,7 @@ Public Class frmMain
             ValueList = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + keyName, True).GetValueNames
             For k = 0 To ValueList.Length - 1
                 TempHandler = ValueList(k)
-                List.Add(TempHandler)
+                List.Add(TempHandler.ToLower)
             Next
         Next
         Box.BeginUpdate()
@@ -512,10 +512,10 @@ Public Class frmMain
         ' read all unused handlers and save to "Box" Listbox 
         For Each Handler As String In Handlers
             ' These four built-in handlers are never listed as unused, even when no category
-            ' references them.
-            If Not Handler = "MSPromptEachTime" And Not Handler = "MSPromptEachTimeNoContent" _
-            And Not Handler = "MSTakeNoAction" And Not Handler = "MSSHAudioDevHandler" Then
-                If Not List.Contains(Handler) Then
+            ' references them. Names compare without case, as the registry's do.
+            If Not Handler.ToLower = "msprompteachtime" And Not Handler.ToLower = "msprompteachtimenocontent" _
+            And Not Handler.ToLower = "mstakenoaction" And Not Handler.ToLower = "msshaudiodevhandler" Then
+                If Not List.Contains(Handler.ToLower) Then
                     ' DefaultHandler is never assigned here, so no unused item is marked as the
                     ' default.
                     GetEventHandlerInfo(Handler, True, DefaultHandler)
@@ -993,8 +993,8 @@ Public Class frmMain
 
                 ' The current category is shown checked and disabled, since sending there would
                 ' change nothing.
-                CM1.MenuItems(i).Enabled = cTab.SelectedIndex <> i
-                CM1.MenuItems(i).Checked = cTab.SelectedIndex = i
+                CM.MenuItems("sendto").MenuItems(i).Enabled = cTab.SelectedIndex <> i
+                CM.MenuItems("sendto").MenuItems(i).Checked = cTab.SelectedIndex = i
 
             Next
         End If
@@ -1197,7 +1197,7 @@ Public Class frmMain
                                 "Handlers\" & HandlerItem, False).GetValue("InvokeProgID", ""))
                 TempInvokeVerb = CStr(Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\" & _
                                 "Handlers\" & HandlerItem, False).GetValue("InvokeVerb", ""))
-                If HandlerItem <> KeyName AndAlso TempInvokeProgID = InvokeProgID AndAlso TempInvokeVerb = InvokeVerb Then
+                If HandlerItem.ToLower <> KeyName.ToLower AndAlso TempInvokeProgID = InvokeProgID AndAlso TempInvokeVerb = InvokeVerb Then
                     Return False
                 End If
             Next
@@ -1239,6 +1239,7 @@ Public Class frmMain
             Next
             BackupFile = ""
             Dim BackupFilepath As String = Application.StartupPath + "\Backups\"
+            IO.Directory.CreateDirectory(BackupFilepath)
             If BkFileContent.Length > 0 Then
                 ' The name hashes the key name with the current date and minute, so two calls
                 ' within one minute append to the same file.
