@@ -2,6 +2,7 @@
 # programs at this host's stand-ins for Windows (see README.md) and gives a new registry store the
 # keys every Windows installation has, from stubs/Windows/registry.reg.
 export MONO_IOMAP=all
+export FONTCONFIG_FILE="$here/stubs/fonts.conf"
 export SystemRoot="$here/stubs/Windows"
 export PATH="$SystemRoot:$PATH"
 export LD_LIBRARY_PATH="$here/stubs/win32${LD_LIBRARY_PATH:+:$LD_LIBRARY_PATH}"

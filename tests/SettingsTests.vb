@@ -145,9 +145,8 @@ Public Class SettingsTests
             Raise(frm, "llAuthorWWW_LinkClicked", New LinkLabelLinkClickedEventArgs(Nothing))
             Assert.Equal(Asked + 2, MsgBoxesAnswered)
 
-            ' (Mono's Process.Start drops the "\" of the program's path on the way to notepad.exe.)
             Dim Shown As String = Recorded("notepad.exe", AddressOf frm.cmdEditLanguage.PerformClick)
-            Assert.Equal(Norm(English).Replace("/", ""), Shown.Replace("/", ""))
+            Assert.Equal(Norm(English), Norm(Shown))
         End Using
     End Sub
 

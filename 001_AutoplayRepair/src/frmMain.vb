@@ -2618,7 +2618,7 @@ Public Class frmMain
     Private Sub cmdEditLanguage_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEditLanguage.Click
         If cbLanguages.SelectedIndex >= 0 Then
             Try
-                Process.Start("notepad.exe", " " & LngFileList(cbLanguages.SelectedIndex))
+                Process.Start("notepad.exe", " " & """" & LngFileList(cbLanguages.SelectedIndex) & ControlChars.Quote)
             Catch ex As Exception
                 ShowErrorMsg(ex)
             End Try
