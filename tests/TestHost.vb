@@ -4,6 +4,18 @@ Imports Autoplay_Repair
 
 ' The tests share one registry store and the program's modules, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+<Assembly: AssemblyFixture(GetType(FirstTimer))>
+
+''' <summary>
+''' Starts the process's first System.Threading.Timer before the tests. Otherwise the runner's
+''' exit watchdog starts it while Mono aborts the thread pool at exit, and Mono crashes (exit 134)
+''' after all tests passed.
+''' </summary>
+Public Class FirstTimer
+    Public Sub New()
+        Task.Delay(1).Wait()
+    End Sub
+End Class
 
 ''' <summary>
 ''' Joins the program's parts as frmMain.Main does, without its message loop, and answers the
