@@ -76,8 +76,12 @@ Public Class UpdaterTests
                 End Function)
     End Sub
 
+    ''' <summary>
+    ''' Now and then Mono takes 40 seconds to end a program that ends on another thread: its
+    ''' finalizer thread hangs at exit until Mono gives up on it.
+    ''' </summary>
     Function Ends(ByVal Updater As Process) As Boolean
-        Return Updater.WaitForExit(15000)
+        Return Updater.WaitForExit(60000)
     End Function
 
     <Fact>
