@@ -1239,8 +1239,8 @@ Public Class frmMain
             Next
             BackupFile = ""
             Dim BackupFilepath As String = Application.StartupPath + "\Backups\"
-            IO.Directory.CreateDirectory(BackupFilepath)
             If BkFileContent.Length > 0 Then
+                IO.Directory.CreateDirectory(BackupFilepath)
                 ' The name hashes the key name with the current date and minute, so two calls
                 ' within one minute append to the same file.
                 BackupFile = BackupFilepath & CreateHashFromString(RegKey.Name) & ".reg"
