@@ -163,24 +163,35 @@ Public Class AutoplayTests
         File.WriteAllText(NoIcons, "Icons=0" & vbLf)
         Dim Listed As Integer = -1
         Dim Asked As Integer = MsgBoxesAnswered
+        Dim Field As Func(Of frmEditHandler, String, Object) = Function(dlg, Name) GetType(frmEditHandler).GetField(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg)
+        Dim Loaded As Func(Of frmEditHandler, Boolean) = Function(dlg) Not CType(Field(dlg, "t"), Threading.Thread).IsAlive
+        ' The threads the path box was changed on.
+        Dim Threads As New List(Of Integer)
+        Dim IconBefore As Object = Nothing, IconAfterCancel As Object = Nothing
         SelectHandler("TestRefHandler")
         AnswerDialog(Of frmEditHandler)(Sub(dlg)
-                                            ' The panel loads on its own thread; this one waits without
-                                            ' handling the window's messages meanwhile.
+                                            AddHandler dlg.TextBox3.TextChanged, Sub() Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
                                             dlg.cmdIcon.PerformClick()
-                                            CType(GetType(frmEditHandler).GetField("t", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dlg), Threading.Thread).Join()
+                                            WaitFor(Function() Loaded(dlg))
                                             Listed = dlg.LV.Items.Count
-                                            ' A file without icons, loaded here: Mono's window system can't
-                                            ' show a message box from the loading thread reliably.
-                                            GetType(frmEditHandler).GetField("IconFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(dlg, NoIcons)
+                                            ' Cancelling the icon file dialog keeps the icon.
+                                            IconBefore = Field(dlg, "IconFile")
+                                            AnswerDialog(Of Form)(Sub(Dialog) Dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Cancel").PerformClick(), "DialogForm")
+                                            dlg.Button2.PerformClick()
+                                            IconAfterCancel = Field(dlg, "IconFile")
+                                            ' A file without icons, typed into the path box.
                                             AnswerMsgBox("OK")
-                                            dlg.LoadIcons()
+                                            dlg.TextBox3.Text = NoIcons
+                                            WaitFor(Function() Loaded(dlg) AndAlso MsgBoxesAnswered > Asked)
                                             dlg.cmdCancel.PerformClick()
                                         End Sub)
         frm.Handler_Modify()
         ' The stand-in shell32.dll holds 339 icons.
         Assert.Equal(339, Listed)
         Assert.Equal(Asked + 1, MsgBoxesAnswered)
+        ' The loading thread leaves the window's controls to the window's thread.
+        Assert.Equal({Threading.Thread.CurrentThread.ManagedThreadId}, Threads.Distinct())
+        Assert.Equal(IconBefore, IconAfterCancel)
     End Sub
 
     <Fact>
@@ -259,7 +270,20 @@ Public Class AutoplayTests
         Assert.Null(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "Handlers\TestErase"))
         Assert.Null(Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\TestProgID\shell\erase"))
         Assert.DoesNotContain("TestErase", Names(), StringComparer.OrdinalIgnoreCase)
+
+        ' The category backup can't be written where a folder stands in its place: the user is told.
+        Category(_EventHandlers.MusikFiles).SetValue("TestBlocked", "")
+        WaitFor(Function() Now.Second < 55)
+        Dim Blocked As String = Backups & "\" & CStr(frm.CreateHashFromString(Registry.LocalMachine.OpenSubKey(AUTOPLAY & "EventHandlers\", True).Name)) & ".reg"
+        Directory.CreateDirectory(Blocked)
+        Dim Asked As Integer = MsgBoxesAnswered
+        Dim Told As Timer = AnswerMsgBox("OK")
+        frm.DeleteFromAllCategories("TestBlocked")
+        Told.Stop()
+        Directory.Delete(Blocked)
+        Assert.Equal(Asked + 1, MsgBoxesAnswered)
     End Sub
+
 
     <Fact>
     Sub AllowDeleteInvokeVerbKeepsASharedOrMissingVerb()
@@ -294,6 +318,15 @@ Public Class AutoplayTests
         frm.cmd_panel_disable_Default.PerformClick()
         Assert.True(frm.LV.Items.Cast(Of ListViewItem).All(Function(i) i.Checked))
         Assert.Equal(New Byte() {0, 0, 0, 0}, Policies.GetValue("NoDriveAutoRun"))
+
+        ' A policy stores the mask as a DWORD as well.
+        Policies.SetValue("NoDriveAutoRun", 4, RegistryValueKind.DWord)
+        Dim Asked As Integer = MsgBoxesAnswered
+        Dim Unasked As Timer = AnswerMsgBox("OK")
+        frm.ReadAutoplayEnabled()
+        Unasked.Stop()
+        Assert.Equal(Asked, MsgBoxesAnswered)
+        Assert.Equal({2}, frm.LV.Items.Cast(Of ListViewItem).Where(Function(i) Not i.Checked).Select(Function(i) i.Index))
         Policies.DeleteValue("NoDriveAutoRun")
     End Sub
 

@@ -79,9 +79,9 @@ Module TestHost
 
     ''' <summary>
     ''' Answers the next dialogs of type T (of the named type, when given) that open, from inside
-    ''' its modal loop.
+    ''' its modal loop. Stopping the timer it returns stops it waiting for them.
     ''' </summary>
-    Sub AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing, Optional ByVal Count As Integer = 1)
+    Function AnswerDialog(Of T As Form)(ByVal Answer As Action(Of T), Optional ByVal TypeName As String = Nothing, Optional ByVal Count As Integer = 1) As Timer
         Dim Before As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
         Dim Timer As New Timer With {.Interval = 100}
         AddHandler Timer.Tick, Sub()
@@ -97,19 +97,21 @@ Module TestHost
                                    Next
                                End Sub
         Timer.Start()
-    End Sub
+        Return Timer
+    End Function
 
     ''' <summary>
     ''' Clicks the button with this text in each of the next message boxes.
     ''' </summary>
-    Sub AnswerMsgBox(ByVal ButtonText As String, Optional ByVal Count As Integer = 1)
-        AnswerDialog(Of Form)(Sub(Box)
+    Function AnswerMsgBox(ByVal ButtonText As String, Optional ByVal Count As Integer = 1) As Timer
+        Return AnswerDialog(Of Form)(Sub(Box)
                                   MsgBoxesAnswered += 1
                                   For Each Control As Control In Box.Controls
                                       If TypeOf Control Is Button AndAlso Control.Text.Replace("&", "") = ButtonText Then CType(Control, Button).PerformClick()
                                   Next
                               End Sub, "MessageBoxForm", Count)
-    End Sub
+    End Function
+
 
     ''' <summary>
     ''' Runs the program's Main, which shows the window and waits until Answer has closed it.

@@ -375,7 +375,8 @@ Public Class frmEditHandler
         openicon.FilterIndex = 5
         openicon.CheckFileExists = True
 
-        openicon.ShowDialog(Me)
+        ' A cancelled dialog keeps the icon file and index as they were.
+        If openicon.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
         ' Kept so LoadIcons can show the previous file and index when the chosen file has no
         ' icons.
         OldIconfile = IconFile
@@ -397,10 +398,11 @@ Public Class frmEditHandler
     End Sub
 
     ''' <summary>
-    ''' Runs on a worker thread and touches controls directly. EnableControls(False) must come
-    ''' before the first control access because it turns off the cross-thread check.
+    ''' Started on a worker thread, it hands itself to the window's thread, which owns the controls,
+    ''' so loads run there one after another.
     ''' </summary>
     Public Sub LoadIcons()
+        If Me.InvokeRequired Then Me.Invoke(New MethodInvoker(AddressOf LoadIcons)) : Exit Sub
         Dim icon As Icon = Me.Icon
         Dim lvi As New ListViewItem
         Dim ic As ImageList
@@ -468,14 +470,8 @@ Public Class frmEditHandler
     End Sub
 
     Public Sub EnableControls(ByVal Enabled As Boolean)
-        ' CheckForIllegalCrossThreadCalls is a static property, so this turns the check off for
-        ' every control in the process, not just this form.
-        Control.CheckForIllegalCrossThreadCalls = False
-
-        Control.CheckForIllegalCrossThreadCalls = False
-        Control.CheckForIllegalCrossThreadCalls = False
-        Control.CheckForIllegalCrossThreadCalls = False
         cmdCancel.Enabled = Enabled
+        cmdIcon.Enabled = Enabled
         cmdApply.Enabled = Enabled
         Button2.Enabled = Enabled
         TextBox3.ReadOnly = Not Enabled
@@ -500,6 +496,8 @@ Public Class frmEditHandler
                 IconIndex = 0
             End If
 
+            ' The load enables the button again when it has run.
+            Me.cmdIcon.Enabled = False
             Me.threadloadicons()
             Me.Height = 432
             Me.cmdIcon.Text = "%s <<".Replace("%s", modLang.sIcon)
@@ -507,7 +505,6 @@ Public Class frmEditHandler
             Me.Height = 208
             Me.cmdIcon.Text = "%s >>".Replace("%s", modLang.sIcon)
         End If
-        Me.cmdIcon.Enabled = False
     End Sub
 
     ''' <summary>
@@ -587,8 +584,8 @@ Public Class frmEditHandler
 
     Private Sub frmModify_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
-        ' Closing is refused while a load runs, because the worker still writes to this form's
-        ' controls.
+        ' Closing is refused while the loading thread runs, before it has handed the load to this
+        ' window's thread.
         If t.ThreadState = Threading.ThreadState.Running Then
             MsgBox(modLang.Msg_LoadingIcons, MsgBoxStyle.Information)
             e.Cancel = True

@@ -866,7 +866,10 @@ Public Class frmMain
             ' Without a NoDriveAutoRun value, every drive stays checked, which means autorun is
             ' allowed.
             If Array.IndexOf(RegValueNames, "NoDriveAutoRun") >= 0 Then
-                Dim tmpByteArray As Byte() = CType(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer").GetValue("NoDriveAutoRun", ""), Byte())
+                Dim tmpValue As Object = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer").GetValue("NoDriveAutoRun", "")
+                ' Policies store the mask as a DWORD as often as binary; its bytes are the same mask.
+                If TypeOf tmpValue Is Integer Then tmpValue = BitConverter.GetBytes(CInt(tmpValue))
+                Dim tmpByteArray As Byte() = CType(tmpValue, Byte())
                 ' BitArray numbers bits from the least significant bit of the first byte, the same
                 ' order SaveAutoplayEnabled writes. The bytes 04 00 00 00 set only bit 2, so only
                 ' C: ends up unchecked.
@@ -1212,7 +1215,7 @@ Public Class frmMain
     Function DeleteFromAllCategories(ByVal HandlerName As String) As String
         ' Removes the handler's value from every EventHandlers category and writes a .reg file
         ' that adds those values back with empty data. It returns "" when no category listed the
-        ' handler, and Nothing on any error.
+        ' handler, and Nothing on any error, which it shows.
         Dim BackupFile As String
         Try
             Dim RegKey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\", True)
@@ -1255,7 +1258,7 @@ Public Class frmMain
 
 
         Catch ex As Exception
-
+            ShowErrorMsg(ex)
         End Try
     End Function
 
@@ -2240,6 +2243,11 @@ Public Class frmMain
         End If
         Dim p As String = path
         id = Shell("regedit.exe", AppWinStyle.NormalFocus)
+        ' The keys are sent once regedit's window has started and takes input.
+        Try
+            Process.GetProcessById(id).WaitForInputIdle(5000)
+        Catch ex As Exception
+        End Try
         Dim letter As String
         ' Each "\" is sent as a Right arrow, which expands the current node. Other characters are
         ' typed to jump to the matching child. Example: "HKEY_CURRENT_USER\Software" types the
@@ -2249,6 +2257,8 @@ Public Class frmMain
             If letter = "\" Then
                 System.Windows.Forms.SendKeys.Send("{RIGHT}")
             Else
+                ' Characters SendKeys reads as modifiers or groups are sent in braces.
+                If "+^%~(){}".Contains(letter) Then letter = "{" & letter & "}"
                 SendKeys.Send(letter)
             End If
         Next
@@ -2260,6 +2270,7 @@ Public Class frmMain
             Dim l As String
             For i As Integer = 0 To n.Length - 1
                 l = CStr(n.Chars(i))
+                If "+^%~(){}".Contains(l) Then l = "{" & l & "}"
                 SendKeys.Send(l.ToUpper)
             Next
         End If
@@ -2340,6 +2351,7 @@ Public Class frmMain
         keyList.Add(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", False))
         keyList.Add(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\RunOnce", False))
         keyList.Add(Registry.CurrentUser.OpenSubKey("Software\APR\DeletedEntries", False))
+        keyList.Add(Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\policies\Explorer\Run", False))
 
         ' The file name has a fixed prefix and a date-and-minute hash. A second backup in the same
         ' minute therefore replaces the first, because MergebackupFiles deletes an existing
@@ -2409,7 +2421,7 @@ Public Class frmMain
                     KeyShortName = IO.Path.GetFileNameWithoutExtension(ERegKey)
                     BackupFile = BackupFilepath & RegKeyShort & "_" & KeyShortName & "_" & CreateHashFromString(ERegKey) & Filetag
 
-                    RegKeyParam = " /e " & """" & BackupFile & " " & """" & ERegKey
+                    RegKeyParam = " /e " & """" & BackupFile & """" & " " & """" & ERegKey & """"
                     ' The third argument makes Shell wait for regedit to finish, so the file
                     ' exists by the time it is checked below.
                     Shell(RegEditPath & RegKeyParam, AppWinStyle.MinimizedFocus, True)

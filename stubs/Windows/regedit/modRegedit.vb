@@ -13,11 +13,9 @@ Public Module modRegedit
         Dim Args As String = Command().Replace("""", "").Trim()
         Try
             If Args.StartsWith("/e", StringComparison.OrdinalIgnoreCase) Then
-                ' The file and the key may arrive as one argument, the way Make_Backup quotes
-                ' them, so the file name ends at ".reg" and the key follows it.
-                Dim Rest As String = Args.Substring(2).Trim()
-                Dim FileEnd As Integer = Rest.IndexOf(".reg", StringComparison.OrdinalIgnoreCase) + 4
-                ExportKey(Rest.Substring(0, FileEnd), Rest.Substring(FileEnd).Trim())
+                ' The file and the key are two arguments, each quoted when it holds spaces.
+                Dim Argv As String() = Environment.GetCommandLineArgs()
+                ExportKey(Argv(2), If(Argv.Length > 3, Argv(3), ""))
             ElseIf Args.StartsWith("/s", StringComparison.OrdinalIgnoreCase) Then
                 ImportFile(Args.Substring(2).Trim())
             Else
