@@ -116,7 +116,8 @@ Public Class AutorunEntry
         Try
             Me.CreateDeactivatedRegistryKey()
             Dim str1 As String = name
-            Dim str2 As String = Me.GetValue(name)
+            ' The value is copied as stored: %variables% unexpanded, texts and bytes as they are.
+            Dim str2 As Object = m_regkey.GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
             Dim type As RegistryValueKind = m_regkey.GetValueKind(str1)
             ' The copy into the holding subkey comes before the delete, so if writing fails the
             ' entry stays active instead of being lost.
@@ -140,7 +141,7 @@ Public Class AutorunEntry
             Else
                 'key exists
                 Dim str1 As String = name
-                Dim str2 As String = Me.GetDeactivatedValue(name)
+                Dim str2 As Object = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
                 Dim type As RegistryValueKind = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValueKind(str1)
                 ' The value is restored before it is removed from the holding subkey, so a failed
                 ' write leaves it deactivated rather than gone.

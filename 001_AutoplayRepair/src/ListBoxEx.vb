@@ -76,7 +76,7 @@ Public Class ListBoxEx
             f = fb
             brush_controltext = brush_Main
         Else
-            g.FillRectangle(New SolidBrush(SystemColors.Window), e.Bounds)
+            g.FillRectangle(SystemBrushes.Window, e.Bounds)
         End If
 
         If Not li.Icon Is Nothing Then
@@ -87,6 +87,7 @@ Public Class ListBoxEx
         Dim OriginalText As String = itemText
         ' Text wider than the list minus 45 pixels is cut from the end until the rest plus "..."
         ' fits, e.g. a 300-pixel list allows 255 pixels. The flag drives the tooltip in MouseMove.
+        li.TextStringTooLong = False
         If CInt(g.MeasureString(itemText, f).Width) >= LBWidth - 45 Then
             li.TextStringTooLong = True
             Dim counter As Integer
@@ -108,6 +109,8 @@ Public Class ListBoxEx
             g.DrawString(li.Text2, fr, brush_Sub, New RectangleF(x + 42, y + 7 + Font.Height - 1, Width - 42 - 2, Font.Height))
         End If
         brush_controltext.Dispose()
+        brush_Main.Dispose()
+        brush_Sub.Dispose()
     End Sub
 
     Protected Overrides Sub OnMeasureItem(ByVal e As System.Windows.Forms.MeasureItemEventArgs)
@@ -135,8 +138,8 @@ Public Class ListBoxEx
         If Not li.TextStringTooLong Then
             tp.RemoveAll()
         Else
-            ' Set only while empty so it is not reassigned on every mouse move.
-            If tp.GetToolTip(Me) = "" Then
+            ' Set only when the row's text differs, so it is not reassigned on every mouse move.
+            If tp.GetToolTip(Me) <> li.Text & vbNewLine & li.Text2 Then
                 tp.SetToolTip(Me, li.Text & vbNewLine & li.Text2)
             End If
         End If

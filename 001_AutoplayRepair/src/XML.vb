@@ -81,7 +81,7 @@ Module XML
             ' lines.
             Return Val.Replace("/n", vbNewLine)
         Catch ex As Exception
-            'Do nothing
+            Return DefaultValue
         End Try
     End Function
 

@@ -180,7 +180,9 @@ Public Class frmEditHandler
                         EnableIfMS(False)
                     End If
 
-                    Dim appline As String = Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\" & sInvokeProgID & "\shell\" & sInvokeVerb & "\command", True).GetValue("", "")
+                    Dim commandkey As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\" & sInvokeProgID & "\shell\" & sInvokeVerb & "\command", True)
+                    Dim appline As String = commandkey.GetValue("", "")
+                    commandkey.Close()
 
                     GetFilePath(appline, "*.exe""")
                     If TextBox5.Text.Length = 0 Then GetFilePath(appline, "*.exe")
@@ -244,7 +246,7 @@ Public Class frmEditHandler
     Public Function IsCLSIDonly(ByVal sInvokeProgID As String) As Boolean
         Dim result As RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\" & sInvokeProgID & "\CLSID\", True)
         If sInvokeProgID = "" Then Return False
-        If result Is Nothing Then Return False Else Return True
+        If result Is Nothing Then Return False Else result.Close() : Return True
     End Function
 
     Private Sub cmdApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdApply.Click

@@ -305,6 +305,7 @@ Public Module modLang
         AboutText = XML.GetXMLValLng("General", "AboutText", AboutText)
 
         ' Message keys match the field names exactly.
+        Msg_ErrorOccurred = XML.GetXMLValLng("Messages", "Msg_ErrorOccurred", Msg_ErrorOccurred)
         Msg_ClearDeletedEntries = XML.GetXMLValLng("Messages", "Msg_ClearDeletedEntries", Msg_ClearDeletedEntries)
         Msg_DeletePermanently = XML.GetXMLValLng("Messages", "Msg_DeletePermanently", Msg_DeletePermanently)
         Msg_HandlerErase = XML.GetXMLValLng("Messages", "Msg_HandlerErase", Msg_HandlerErase)

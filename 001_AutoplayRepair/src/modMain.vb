@@ -61,6 +61,7 @@ Public Module modMain
 
     Private Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByVal lpLibFileName As String) As Integer
     Private Declare Function LoadString Lib "user32" Alias "LoadStringA" (ByVal hInstance As Integer, ByVal wID As Integer, ByVal lpBuffer As String, ByVal nBufferMax As Integer) As Integer
+    Private Declare Function FreeLibrary Lib "kernel32" (ByVal hLibModule As Integer) As Integer
 
     ''' <summary>
     ''' Reads string-table entry ID from the given library through the ANSI API.
@@ -74,6 +75,7 @@ Public Module modMain
         Dim Buffer As String = New String(ControlChars.NullChar, 255)
         hModule = LoadLibrary(Filename)
         retval = LoadString(hModule, ID, Buffer, 255)
+        FreeLibrary(hModule)
         Return (Buffer.Trim(ControlChars.NullChar))
 
     End Function
@@ -135,9 +137,11 @@ Public Module modMain
             ' copy, the returned Icon would point at a freed handle.
             GetIcon = CType(System.Drawing.Icon.FromHandle(phiconLarge(0)).Clone, Icon)
             DestroyIcon(phiconLarge(0))
+            DestroyIcon(phiconSmall(0))
         Else
             GetIcon = CType(System.Drawing.Icon.FromHandle(phiconSmall(0)).Clone, Icon)
             DestroyIcon(phiconSmall(0))
+            DestroyIcon(phiconLarge(0))
         End If
     End Function
 
@@ -197,9 +201,10 @@ Public Module modMain
 
             uFlags = SHGFI_ICON Or flag
             ReturnValue = SHGetFileInfo(arg, 0, shinfo, Marshal.SizeOf(shinfo), uFlags)
-            ' This Icon wraps the handle from SHGetFileInfo directly. It is neither cloned nor
-            ' destroyed here. Any exception returns Nothing.
-            GetDefaultIcon = System.Drawing.Icon.FromHandle(shinfo.hIcon)
+            ' The Icon is a copy, so the handle from SHGetFileInfo is destroyed here. Any exception
+            ' returns Nothing.
+            GetDefaultIcon = CType(System.Drawing.Icon.FromHandle(shinfo.hIcon).Clone, Icon)
+            DestroyIcon(shinfo.hIcon)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -622,6 +627,7 @@ Public Module modMain
         Arc2.Dispose()
         Arc.Dispose()
         brush.Dispose()
+        linearBrush.Dispose()
         linearBrush2.Dispose()
     End Sub
 

@@ -1,7 +1,7 @@
 /*
  * Stand-in for the Windows shell, for Autoplay Repair under Mono on Linux.
  *
- * It holds just the six functions modMain declares from shell32.dll, user32.dll and kernel32.dll.
+ * It holds just the seven functions modMain declares from shell32.dll, user32.dll and kernel32.dll.
  * Built as libshell32.so, with libuser32.so, libUser32.so and libkernel32.so as links to it, it is
  * found through LD_LIBRARY_PATH. Icons are blank libgdiplus bitmaps, which Mono's Icon.FromHandle
  * takes as an HICON. Paths arrive with backslashes.
@@ -118,25 +118,42 @@ int ShellExecuteEx(SHELLEXECUTEINFO *info)
     return 1;
 }
 
-/* A module handle is its place in this table plus one, so it fits the Integer the caller keeps. */
+/* A module handle is its place in this table plus one, so it fits the Integer the caller keeps.
+ * A module stays loaded until FreeLibrary has been called as often as LoadLibraryA. */
 static char *modules[256];
+static int loads[256];
 
 int LoadLibraryA(const char *file)
 {
     char path[4096];
     struct stat st;
-    int i;
+    int i, free_slot = -1;
 
     unix_path(file, path, sizeof path);
     if (stat(path, &st) != 0)
         return 0;
-    for (i = 0; i < 256 && modules[i]; i++)
-        if (strcmp(modules[i], path) == 0)
+    for (i = 0; i < 256; i++)
+        if (modules[i] && strcmp(modules[i], path) == 0) {
+            loads[i]++;
             return i + 1;
-    if (i == 256)
+        } else if (!modules[i] && free_slot < 0)
+            free_slot = i;
+    if (free_slot < 0)
         return 0;
-    modules[i] = strdup(path);
-    return i + 1;
+    modules[free_slot] = strdup(path);
+    loads[free_slot] = 1;
+    return free_slot + 1;
+}
+
+int FreeLibrary(int module)
+{
+    if (module < 1 || module > 256 || !modules[module - 1])
+        return 0;
+    if (--loads[module - 1] == 0) {
+        free(modules[module - 1]);
+        modules[module - 1] = NULL;
+    }
+    return 1;
 }
 
 int LoadStringA(int module, unsigned int id, char *buffer, int size)
