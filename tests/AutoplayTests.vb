@@ -284,7 +284,6 @@ Public Class AutoplayTests
         Assert.Equal(Asked + 1, MsgBoxesAnswered)
     End Sub
 
-
     <Fact>
     Sub AllowDeleteInvokeVerbKeepsASharedOrMissingVerb()
         Dim Handlers As String = AUTOPLAY & "Handlers\"

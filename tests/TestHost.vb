@@ -112,7 +112,6 @@ Module TestHost
                               End Sub, "MessageBoxForm", Count)
     End Function
 
-
     ''' <summary>
     ''' Runs the program's Main, which shows the window and waits until Answer has closed it.
     ''' </summary>

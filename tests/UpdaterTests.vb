@@ -159,6 +159,30 @@ Public Class UpdaterTests
         Assert.True(Ends(Updater))
         Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
         Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+
+        ' A file whose download breaks off ends the update as well, with the other files unchanged.
+        Publish("2.2.3" & vbLf & "Better icons." & vbLf)
+        File.WriteAllText(Path.Combine(AppDir, "Broken.txt"), "old")
+        File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Broken.txt"), "new")
+        Dim Dropping As String = Path.Combine(Served, "drop.py")
+        File.WriteAllText(Dropping, "import functools, http.server, sys" & vbLf & "sys.path.insert(0, sys.argv[3])" & vbLf & "import server" & vbLf &
+                          "class Drop(server.Handler):" & vbLf & "    def do_GET(self):" & vbLf &
+                          "        if self.path.endswith('/Broken.txt'): self.close_connection = True; return" & vbLf & "        super().do_GET()" & vbLf &
+                          "http.server.ThreadingHTTPServer(('127.0.0.1', int(sys.argv[1])), functools.partial(Drop, directory=sys.argv[2])).serve_forever()" & vbLf)
+        Dim DroppingServer As Process = Process.Start("python3", """" & Dropping & """ " & (PORT + 2) & " """ & Served & """ """ & Path.Combine(Stubs, "update-server") & """")
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & (PORT + 2))
+        Try
+            Threading.Thread.Sleep(1000)
+            Updater = StartUpdater(0)
+            PressReturn("Updater")
+            PressReturn("Auto Updater", 3000, Once:=True)
+            Assert.True(Ends(Updater))
+            Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
+            Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
+        Finally
+            DroppingServer.Kill()
+            Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+        End Try
     End Sub
 
     <Fact>

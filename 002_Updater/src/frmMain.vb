@@ -93,7 +93,8 @@ Public Class frmMain
             myExecFile = IO.Path.GetFileName(Application.ExecutablePath)
             Try
                 panel_update.Tag = Me.Icon
-                cmdOK.Text = "Cancel"
+                ' The window's controls are changed on the window's thread.
+                Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Cancel"))
                 cmdOK.DialogResult = Windows.Forms.DialogResult.Cancel
 
                 ShowUpdateStatus("Connecting to server...")
@@ -107,7 +108,7 @@ Public Class frmMain
                 If CInt(OldVersion.Replace(".", "")) < CInt(NewVersion.Replace(".", "")) Then
 
                     AppActivate("Auto Updater")
-                    cmdOK.Text = "Update"
+                    Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Update"))
                     cmdOK.DialogResult = Windows.Forms.DialogResult.OK
                     Silent_Update = False
                     panel_update.Tag = SystemIcons.Question
@@ -118,14 +119,14 @@ Public Class frmMain
                     v.ReadLine() & vbCrLf & _
                     "Do you want to update '%s' now?")
 
-                    Opacity = 1
+                    Me.Invoke(New MethodInvoker(Sub() Opacity = 1))
 
                     upt.Suspend()
 
                     panel_update.Tag = Me.Icon
                     ShowUpdateStatus("Downloading...")
                     cmdOK.DialogResult = Windows.Forms.DialogResult.Cancel
-                    cmdOK.Text = "Cancel"
+                    Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Cancel"))
                     IO.Directory.CreateDirectory(UpdFilePath)
 
                     For Each File As String In AppFiles
@@ -140,15 +141,18 @@ Public Class frmMain
                                 ' Don't update yourself.
                             End If
                         Catch E As Exception
-                            If Not Err.Number = 5 Then
+                            ' A file the server answers it does not have, such as Settings.xml, is
+                            ' skipped; any other failure ends the update before a file is replaced.
+                            If Not (TypeOf E Is Net.WebException AndAlso CType(E, Net.WebException).Response IsNot Nothing) Then
                                 ShowUpdateStatus("An error has occured during update process." & File & " could not be downloaded." & vbCrLf & E.Message)
+                                Throw
                             End If
                         End Try
                     Next
 
                     panel_update.Tag = SystemIcons.Information
                     ShowUpdateStatus("Download complete.")
-                    cmdOK.Enabled = False
+                    Me.Invoke(New MethodInvoker(Sub() cmdOK.Enabled = False))
                     ' Hidden by the window's own thread: Mono deadlocks when another thread hides a form.
                     Me.Invoke(New MethodInvoker(AddressOf Me.Hide))
                     MsgBox("Download complete. '%s' will restart now...".Replace("%s", AppName), MsgBoxStyle.Information)
@@ -165,11 +169,11 @@ Public Class frmMain
                     UpdateFiles()
                 Else
                     If Not Silent_Update Then
-                        Opacity = 1
+                        Me.Invoke(New MethodInvoker(Sub() Opacity = 1))
                         panel_update.Tag = SystemIcons.Information
                         ShowUpdateStatus("'%s' is up to date.")
                         cmdOK.DialogResult = DialogResult.Abort
-                        cmdOK.Text = "Close"
+                        Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Close"))
                         upt.Suspend()
                     Else
                         End
@@ -177,7 +181,7 @@ Public Class frmMain
                 End If
             Catch e As Exception
                 If Silent_Update Then : End : End If
-                cmdOK.Text = "Close"
+                Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Close"))
                 cmdOK.DialogResult = Windows.Forms.DialogResult.Abort
                 panel_update.Tag = SystemIcons.Warning
                 ShowUpdateStatus("An error has occured during update process." & vbCrLf & e.Message)
@@ -205,6 +209,7 @@ Public Class frmMain
     End Sub
 
     Sub ShowUpdateStatus(ByVal Text As String)
+        If Me.InvokeRequired Then Me.Invoke(New Action(Of String)(AddressOf ShowUpdateStatus), Text) : Exit Sub
         If Not Text = "" Then
             Text = Text.Replace("%s", AppName)
         End If
@@ -239,6 +244,8 @@ Public Class frmMain
 
         Select Case mydaR
             Case Windows.Forms.DialogResult.OK
+                ' The worker shows Update just before it suspends itself: Resume waits for that.
+                Do Until (upt.ThreadState And Threading.ThreadState.Suspended) <> 0 : Threading.Thread.Sleep(10) : Loop
                 upt.Resume()
             Case Windows.Forms.DialogResult.Cancel
                 upt.Abort()

@@ -75,13 +75,18 @@ Module modMain
 
             Dim size As SizeF = g.MeasureString(text, frm.Font, (w - left - 10)) ' using MeasureString, find out the size
             Dim rect As New RectangleF(left, h / 2 - size.Height / 2, w - left - 10, h - 20) ' and calculate the rectangle of the text
-            g.DrawString(str, New Font(frm.Font, FontStyle.Regular), New SolidBrush(Color.FromArgb(50, 50, 50)), rect, sf) ' draw the text according to the calculations above
+            Using TextFont As New Font(frm.Font, FontStyle.Regular), TextBrush As New SolidBrush(Color.FromArgb(50, 50, 50))
+                g.DrawString(str, TextFont, TextBrush, rect, sf) ' draw the text according to the calculations above
+            End Using
 
             ' draw the border
-            DrawRoundRect(g, New Pen(Color.FromArgb(190, 190, 190)), 0, 0, frm.ClientRectangle.Right - 1, frm.ClientRectangle.Bottom - 1, 8)
+            Using BorderPen As New Pen(Color.FromArgb(190, 190, 190))
+                DrawRoundRect(g, BorderPen, 0, 0, frm.ClientRectangle.Right - 1, frm.ClientRectangle.Bottom - 1, 8)
+            End Using
         Else ' otherwise, make the background transparent
             frm.BackColor = Color.Transparent
         End If
+        sf.Dispose()
     End Sub
 
     Public Sub DrawRoundRect(ByVal g As Graphics, ByVal p As Pen, ByVal x As Single, ByVal y As Single, ByVal width As Single, ByVal height As Single, ByVal radius As Single)
@@ -108,7 +113,9 @@ Module modMain
         Dim col_main As New System.Drawing.Drawing2D.LinearGradientBrush(rect_main, col_main_1, col_main_2, System.Drawing.Drawing2D.LinearGradientMode.ForwardDiagonal)
 
         g.FillRectangle(col_main, frm.ClientRectangle)
-        g.DrawString(Text, frm.Font, New SolidBrush(Color.FromArgb(64, 64, 64)), 10, 10)
+        Using TextBrush As New SolidBrush(Color.FromArgb(64, 64, 64))
+            g.DrawString(Text, frm.Font, TextBrush, 10, 10)
+        End Using
 
         col_main.Dispose()
 

@@ -9,7 +9,7 @@ Module modAppActivate
     Public Sub AppActivate(ByVal Title As String)
         For Each frm As Form In Application.OpenForms
             If frm.Text = Title Then
-                frm.Activate()
+                frm.Invoke(New MethodInvoker(AddressOf frm.Activate))
                 Exit Sub
             End If
         Next
