@@ -345,11 +345,16 @@ Public Class frmEditHandler
 
                         regkey.SetValue("InvokeProgID", ProgID)
                         regkey.SetValue("InvokeVerb", InvokeVerb)
-                        Registry.LocalMachine.CreateSubKey("SOFTWARE\Classes\" & ProgID & "\shell\" & InvokeVerb & "\command")
-                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\" & ProgID & "\shell\" & InvokeVerb & "\command", True).SetValue("", fc_thisappandargs)
+                        With Registry.LocalMachine.CreateSubKey("SOFTWARE\Classes\" & ProgID & "\shell\" & InvokeVerb & "\command")
+                            .SetValue("", fc_thisappandargs)
+                            .Close()
+                        End With
 
                         ' Keeps the verb's display text equal to the Action box.
-                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Classes\", True).CreateSubKey(regkey.GetValue("InvokeProgID", "") & "\shell\" & regkey.GetValue("InvokeVerb", "")).SetValue("", TextBox1.Text)
+                        With Registry.LocalMachine.CreateSubKey("SOFTWARE\Classes\" & regkey.GetValue("InvokeProgID", "") & "\shell\" & regkey.GetValue("InvokeVerb", ""))
+                            .SetValue("", TextBox1.Text)
+                            .Close()
+                        End With
                     End If
                 End If
             End If
