@@ -48,6 +48,27 @@ Public Class UpdaterTests
         Return Process.GetProcessById(Shell(AppDir & "\Updater.exe *" & Fields, AppWinStyle.NormalFocus))
     End Function
 
+    ''' <summary>
+    ''' Starts the update server stand-in on another port, with Change run first on each request,
+    ''' and makes it the programs' proxy until StopChanged.
+    ''' </summary>
+    Function ServeChanged(ByVal ChangedPort As Integer, ByVal Change As String) As Process
+        Dim Script As String = Path.Combine(Served, "changed" & ChangedPort & ".py")
+        File.WriteAllText(Script, "import functools, http.server, sys, time" & vbLf & "sys.path.insert(0, sys.argv[3])" & vbLf & "import server" & vbLf &
+                          "class Changed(server.Handler):" & vbLf & "    def do_GET(self):" & vbLf &
+                          "        " & Change & vbLf & "        super().do_GET()" & vbLf &
+                          "http.server.ThreadingHTTPServer(('127.0.0.1', int(sys.argv[1])), functools.partial(Changed, directory=sys.argv[2])).serve_forever()" & vbLf)
+        Dim Server As Process = Process.Start("python3", """" & Script & """ " & ChangedPort & " """ & Served & """ """ & Path.Combine(Stubs, "update-server") & """")
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & ChangedPort)
+        Threading.Thread.Sleep(1000)
+        Return Server
+    End Function
+
+    Sub StopChanged(ByVal Server As Process)
+        Server.Kill()
+        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+    End Sub
+
     Function Windows(ByVal Title As String) As String()
         Return Shell2("xdotool search --onlyvisible --name ""^" & Title & "$""").Split({ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
     End Function
@@ -128,15 +149,8 @@ Public Class UpdaterTests
         Publish("2.2.3" & vbLf & "Better icons." & vbLf)
         File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Readme.txt"), "new")
         ' The same server, slowed down for the update's files so that there is time to cancel.
-        Dim Slow As String = Path.Combine(Served, "slow.py")
-        File.WriteAllText(Slow, "import functools, http.server, sys, time" & vbLf & "sys.path.insert(0, sys.argv[3])" & vbLf & "import server" & vbLf &
-                          "class Slow(server.Handler):" & vbLf & "    def do_GET(self):" & vbLf &
-                          "        if '/apr/' in self.path: time.sleep(5)" & vbLf & "        super().do_GET()" & vbLf &
-                          "http.server.ThreadingHTTPServer(('127.0.0.1', int(sys.argv[1])), functools.partial(Slow, directory=sys.argv[2])).serve_forever()" & vbLf)
-        Dim SlowServer As Process = Process.Start("python3", """" & Slow & """ " & (PORT + 1) & " """ & Served & """ """ & Path.Combine(Stubs, "update-server") & """")
-        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & (PORT + 1))
+        Dim SlowServer As Process = ServeChanged(PORT + 1, "if '/apr/' in self.path: time.sleep(5)")
         Try
-            Threading.Thread.Sleep(1000)
             Dim Updater As Process = StartUpdater(0)
             PressReturn("Updater")
             PressReturn("Auto Updater", 3000, Once:=True)
@@ -146,8 +160,7 @@ Public Class UpdaterTests
             Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
             Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
         Finally
-            SlowServer.Kill()
-            Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+            StopChanged(SlowServer)
         End Try
     End Sub
 
@@ -164,15 +177,8 @@ Public Class UpdaterTests
         Publish("2.2.3" & vbLf & "Better icons." & vbLf)
         File.WriteAllText(Path.Combine(AppDir, "Broken.txt"), "old")
         File.WriteAllText(Path.Combine(Served, "~appdev", "updates", "apr", "Broken.txt"), "new")
-        Dim Dropping As String = Path.Combine(Served, "drop.py")
-        File.WriteAllText(Dropping, "import functools, http.server, sys" & vbLf & "sys.path.insert(0, sys.argv[3])" & vbLf & "import server" & vbLf &
-                          "class Drop(server.Handler):" & vbLf & "    def do_GET(self):" & vbLf &
-                          "        if self.path.endswith('/Broken.txt'): self.close_connection = True; return" & vbLf & "        super().do_GET()" & vbLf &
-                          "http.server.ThreadingHTTPServer(('127.0.0.1', int(sys.argv[1])), functools.partial(Drop, directory=sys.argv[2])).serve_forever()" & vbLf)
-        Dim DroppingServer As Process = Process.Start("python3", """" & Dropping & """ " & (PORT + 2) & " """ & Served & """ """ & Path.Combine(Stubs, "update-server") & """")
-        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & (PORT + 2))
+        Dim DroppingServer As Process = ServeChanged(PORT + 2, "if self.path.endswith('/Broken.txt'): self.close_connection = True; return")
         Try
-            Threading.Thread.Sleep(1000)
             Updater = StartUpdater(0)
             PressReturn("Updater")
             PressReturn("Auto Updater", 3000, Once:=True)
@@ -180,8 +186,7 @@ Public Class UpdaterTests
             Assert.Equal("old", File.ReadAllText(Path.Combine(AppDir, "Readme.txt")))
             Assert.False(Directory.Exists(Path.Combine(AppDir, "Updates")))
         Finally
-            DroppingServer.Kill()
-            Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & PORT)
+            StopChanged(DroppingServer)
         End Try
     End Sub
 
