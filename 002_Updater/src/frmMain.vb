@@ -97,14 +97,14 @@ Public Class frmMain
                 Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Cancel"))
                 cmdOK.DialogResult = Windows.Forms.DialogResult.Cancel
 
-                ShowUpdateStatus("Connecting to server...")
+                ShowUpdateStatus(Msg_Connecting)
                 Dim strm As IO.Stream = .OpenRead(URL_UpdFile)
-                ShowUpdateStatus("Looking up information...")
+                ShowUpdateStatus(Msg_LookUp)
                 Dim v As New IO.StreamReader(strm)
                 Dim OldVersion As String = Mid(Version, 1, 5)
                 Dim NewVersion As String = v.ReadLine
 
-                ShowUpdateStatus("Look up complete.")
+                ShowUpdateStatus(Msg_LookUpComplete)
                 If CInt(OldVersion.Replace(".", "")) < CInt(NewVersion.Replace(".", "")) Then
 
                     AppActivate("Auto Updater")
@@ -113,18 +113,18 @@ Public Class frmMain
                     Silent_Update = False
                     panel_update.Tag = SystemIcons.Question
 
-                    ShowUpdateStatus("A new version of '%s' is out!" & vbCrLf & _
+                    ShowUpdateStatus(Msg_Old & vbCrLf & _
                     "Installed Version: " & OldVersion & vbCrLf & _
                     "Current Version: " & NewVersion & vbCrLf & _
                     v.ReadLine() & vbCrLf & _
-                    "Do you want to update '%s' now?")
+                    Msg_UpdateNow)
 
                     Me.Invoke(New MethodInvoker(Sub() Opacity = 1))
 
                     upt.Suspend()
 
                     panel_update.Tag = Me.Icon
-                    ShowUpdateStatus("Downloading...")
+                    ShowUpdateStatus(Msg_Downloading)
                     cmdOK.DialogResult = Windows.Forms.DialogResult.Cancel
                     Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Cancel"))
                     IO.Directory.CreateDirectory(UpdFilePath)
@@ -144,18 +144,18 @@ Public Class frmMain
                             ' A file the server answers it does not have, such as Settings.xml, is
                             ' skipped; any other failure ends the update before a file is replaced.
                             If Not (TypeOf E Is Net.WebException AndAlso CType(E, Net.WebException).Response IsNot Nothing) Then
-                                ShowUpdateStatus("An error has occured during update process." & File & " could not be downloaded." & vbCrLf & E.Message)
+                                ShowUpdateStatus(Msg_Error & File & " could not be downloaded." & vbCrLf & E.Message)
                                 Throw
                             End If
                         End Try
                     Next
 
                     panel_update.Tag = SystemIcons.Information
-                    ShowUpdateStatus("Download complete.")
+                    ShowUpdateStatus(Msg_Complete)
                     Me.Invoke(New MethodInvoker(Sub() cmdOK.Enabled = False))
                     ' Hidden by the window's own thread: Mono deadlocks when another thread hides a form.
                     Me.Invoke(New MethodInvoker(AddressOf Me.Hide))
-                    MsgBox("Download complete. '%s' will restart now...".Replace("%s", AppName), MsgBoxStyle.Information)
+                    MsgBox(Msg_Restart.Replace("%s", AppName), MsgBoxStyle.Information)
 
                     Dim ProcName As String = IO.Path.GetFileNameWithoutExtension(Exec_File)
                     Dim ProcessesBy As Process() = Process.GetProcessesByName(ProcName)
@@ -171,7 +171,7 @@ Public Class frmMain
                     If Not Silent_Update Then
                         Me.Invoke(New MethodInvoker(Sub() Opacity = 1))
                         panel_update.Tag = SystemIcons.Information
-                        ShowUpdateStatus("'%s' is up to date.")
+                        ShowUpdateStatus(Msg_UpToDate)
                         cmdOK.DialogResult = DialogResult.Abort
                         Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Close"))
                         upt.Suspend()
@@ -184,10 +184,10 @@ Public Class frmMain
                 Me.Invoke(New MethodInvoker(Sub() cmdOK.Text = "Close"))
                 cmdOK.DialogResult = Windows.Forms.DialogResult.Abort
                 panel_update.Tag = SystemIcons.Warning
-                ShowUpdateStatus("An error has occured during update process." & vbCrLf & e.Message)
+                ShowUpdateStatus(Msg_Error & vbCrLf & e.Message)
                 If upt.ThreadState = Threading.ThreadState.AbortRequested Then
                     panel_update.Tag = SystemIcons.Exclamation
-                    ShowUpdateStatus("Update process has been aborted by the user.")
+                    ShowUpdateStatus(Msg_Abort)
                 End If
             Finally
                 If IO.Directory.Exists(UpdFilePath) Then
@@ -202,7 +202,7 @@ Public Class frmMain
         Silent_Update = SilentUpdate
         upt = New System.Threading.Thread(New Threading.ThreadStart(AddressOf Check_Update))
         If Not Silent_Update Then
-            If MsgBox("Check for Updates now?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then : upt.Start() : Else : End : End If
+            If MsgBox(Msg_CheckNow, MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then : upt.Start() : Else : End : End If
         Else : upt.Start()
         End If
 
