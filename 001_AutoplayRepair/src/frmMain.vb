@@ -2350,7 +2350,7 @@ Public Class frmMain
         ' read values in Run and RunOnce
         keyList.Add(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", False))
         keyList.Add(Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\RunOnce", False))
-        keyList.Add(Registry.CurrentUser.OpenSubKey("Software\APR\DeletedEntries", False))
+        keyList.Add(Registry.CurrentUser.OpenSubKey(APR_REG & "\DeletedEntries", False))
         keyList.Add(Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\policies\Explorer\Run", False))
 
         ' The file name has a fixed prefix and a date-and-minute hash. A second backup in the same
@@ -2594,7 +2594,7 @@ Public Class frmMain
                 LoadLanguageFile(CStr(LngFileList(cbLanguages.SelectedIndex)))
                 ConfigRecentLanguageFile = CStr(LngFileList(cbLanguages.SelectedIndex))
                 SetLabels()
-                Registry.CurrentUser.CreateSubKey("Software\APR")
+                Registry.CurrentUser.CreateSubKey(APR_REG)
 
             Catch ex As Exception
                 ShowErrorMsg(ex)

@@ -8,10 +8,7 @@ Public Module modMain
 #Region "WinAPI"
     Public Const SEE_MASK_INVOKEIDLIST As Integer = &HC
     Public Const SEE_MASK_NOCLOSEPROCESS As Integer = &H40
-    ''' <summary>
-    ''' 1024 is &amp;H400.
-    ''' </summary>
-    Public Const SEE_MASK_FLAG_NO_UI As Integer = 1024
+    Public Const SEE_MASK_FLAG_NO_UI As Integer = &H400
 
     ' Deklarationen für ShellExecuteEx
     Private Declare Function ShellExecuteEx Lib "shell32.dll" Alias "ShellExecuteEx" (ByRef SEI As SHELLEXECUTEINFO) As Integer
