@@ -115,14 +115,13 @@ Public Class AutorunEntry
     Public Function DeactivateEntry(ByVal name As String) As Boolean
         Try
             Me.CreateDeactivatedRegistryKey()
-            Dim str1 As String = name
             ' The value is copied as stored: %variables% unexpanded, texts and bytes as they are.
-            Dim str2 As Object = m_regkey.GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
-            Dim type As RegistryValueKind = m_regkey.GetValueKind(str1)
+            Dim value As Object = m_regkey.GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
+            Dim type As RegistryValueKind = m_regkey.GetValueKind(name)
             ' The copy into the holding subkey comes before the delete, so if writing fails the
             ' entry stays active instead of being lost.
-            m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).SetValue(str1, str2, type)
-            m_regkey.DeleteValue(str1)
+            m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).SetValue(name, value, type)
+            m_regkey.DeleteValue(name)
             Return True
         Catch ex As Exception
             ' Errors are shown here; callers only see False.
@@ -140,13 +139,12 @@ Public Class AutorunEntry
                 Return False
             Else
                 'key exists
-                Dim str1 As String = name
-                Dim str2 As Object = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
-                Dim type As RegistryValueKind = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValueKind(str1)
+                Dim value As Object = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValue(name, "", RegistryValueOptions.DoNotExpandEnvironmentNames)
+                Dim type As RegistryValueKind = m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).GetValueKind(name)
                 ' The value is restored before it is removed from the holding subkey, so a failed
                 ' write leaves it deactivated rather than gone.
-                m_regkey.SetValue(str1, str2, type)
-                m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).DeleteValue(str1)
+                m_regkey.SetValue(name, value, type)
+                m_regkey.OpenSubKey(DEACTIVATED_ENTRIES, True).DeleteValue(name)
                 Return True
             End If
         Catch ex As Exception
