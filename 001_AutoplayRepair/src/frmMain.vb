@@ -61,8 +61,8 @@ Public Class frmMain
                     If ConfigRecentLanguageFile.Length = 0 Then
                         Dim CurrentLanguageDIaplayName As String = System.Globalization.CultureInfo.InstalledUICulture.DisplayName
                         Dim CurrentLanguageEnglishName As String = System.Globalization.CultureInfo.InstalledUICulture.EnglishName
-                        Dim asdf As String() = IO.Directory.GetFiles(LanguageDir, "*.xml")
-                        For Each file As String In asdf
+                        Dim LanguageFiles As String() = IO.Directory.GetFiles(LanguageDir, "*.xml")
+                        For Each file As String In LanguageFiles
                             If CurrentLanguageDIaplayName Like IO.Path.GetFileNameWithoutExtension(file) + "*" _
                                 Or CurrentLanguageEnglishName Like IO.Path.GetFileNameWithoutExtension(file) + "*" Then
                                 ConfigRecentLanguageFile = file
@@ -573,7 +573,7 @@ Public Class frmMain
         Dim sDefaultIcon As String = "<Missing>"
         Dim sSystemPath As String = Environment.GetEnvironmentVariable("SystemRoot") & "\System32\" ' system-32 folder 
         Dim iIconIndex As Integer = 0   ' iconindex 
-        Dim iTempText As ListBoxExItem  ' listboxItem 
+        Dim lbItem As ListBoxExItem  ' listboxItem 
         Dim TempStr2 As String
         Dim sAction As String           ' action of handler 
         Dim sIcon As String             ' icon of handler 
@@ -641,8 +641,8 @@ Public Class frmMain
             End If
 
             ' save to listboxItem 
-            iTempText = New ListBoxExItem(sAction, "", Nothing, GetIcon(TempStr(0), iIconIndex, IconSize.Large), sProvider)
-            With iTempText
+            lbItem = New ListBoxExItem(sAction, "", Nothing, GetIcon(TempStr(0), iIconIndex, IconSize.Large), sProvider)
+            With lbItem
                 .UnUsed = UnUsed
                 .EventHandlerName = EventHandlerProviderName
                 .regkey_Handler = RegKey_Handler
@@ -656,19 +656,19 @@ Public Class frmMain
             If DefaultHandler = EventHandlerProviderName Then
                 ' The default is found by comparing names with the per-user selection, and the
                 ' marker text is appended to the displayed name.
-                iTempText.DefaultItem = True
-                iTempText.Text += " " + AutoplayHandler_Default
-                iTempText.regkey_DefaultHandler = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True)
+                lbItem.DefaultItem = True
+                lbItem.Text += " " + AutoplayHandler_Default
+                lbItem.regkey_DefaultHandler = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True)
             End If
 
             ' add open-folder option at top of the list
-            If iTempText.EventHandlerName = "MSOpenFolder" Then
+            If lbItem.EventHandlerName = "MSOpenFolder" Then
 
                 ' MSOpenFolder is always placed first, whatever order the registry returns.
-                Box.Items.Insert(0, iTempText)
+                Box.Items.Insert(0, lbItem)
             Else
 
-                Box.Items.Add(iTempText)
+                Box.Items.Add(lbItem)
             End If
 
         Catch ex As Exception
@@ -681,11 +681,10 @@ Public Class frmMain
     ''' and Nothing when the selection key is missing; neither matches a named handler.
     ''' </summary>
     Function GetDefaultHandler(ByVal EventhandlerTYPEname As String) As String
-        Dim sTempText As String
         Dim RegKey As Microsoft.Win32.RegistryKey
         RegKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True)
         If RegKey Is Nothing Then
-            Return sTempText
+            Return Nothing
         Else
             Return RegKey.GetValue(EventhandlerTYPEname, "")
         End If
@@ -699,13 +698,13 @@ Public Class frmMain
     Function ShowMsgBox(ByVal regkey_ofHandler As Microsoft.Win32.RegistryKey, ByVal Title As String, ByVal CreateMode As Boolean)
 
         Dim lbItem As ListBoxExItem = Box.SelectedItem
-        Dim msgbox0 As frmEditHandler = New frmEditHandler
-        Dim iTempText As Integer = Box.SelectedIndex
+        Dim frmEdit As frmEditHandler = New frmEditHandler
+        Dim SelectedIndex As Integer = Box.SelectedIndex
 
         ' save handler for the frmEditHandler-Form 
         SelItem = lbItem
 
-        With msgbox0
+        With frmEdit
             ' set form properties
             .CreateMode = CreateMode            ' when createmode is true, then set "SelItem" to "nothing" 
             If CreateMode = True Then SelItem = Nothing
@@ -717,7 +716,7 @@ Public Class frmMain
             .Text = Title                       ' set properties 
             ' Centers the dialog horizontally over the client area, 20 pixels below the window
             ' top. With a 626-pixel client area and a 400-pixel dialog, that is Left + 113.
-            .Location = New Point(Me.Left + (Me.ClientRectangle.Width / 2 - msgbox0.Width / 2), Me.Top + 20)
+            .Location = New Point(Me.Left + (Me.ClientRectangle.Width / 2 - frmEdit.Width / 2), Me.Top + 20)
 
             ' if result =ok then refresh the list 
             If .ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then
@@ -731,7 +730,7 @@ Public Class frmMain
                 If CreateMode = True Then
                     If Box.Items.Count > 0 Then Box.SelectedIndex = Box.Items.Count - 1
                 Else
-                    Box.SelectedIndex = iTempText
+                    Box.SelectedIndex = SelectedIndex
                 End If
                 panel_autoplay.Focus()
                 cTab.Focus()
@@ -1018,14 +1017,14 @@ Public Class frmMain
     ''' errors are ignored, and the list reloads either way.
     ''' </summary>
     Sub Handler_SetAsDefault()
-        Dim iTempText1 As ListBoxExItem = Box.SelectedItem
-        Dim iTempText2 As Integer = Box.SelectedIndex
+        Dim lbItem As ListBoxExItem = Box.SelectedItem
+        Dim SelectedIndex As Integer = Box.SelectedIndex
         Try
-            If iTempText1.DefaultItem = True Then
+            If lbItem.DefaultItem = True Then
                 Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True).DeleteValue(GetHandlerCategoryKeyName(cTab.SelectedIndex), False)
             Else
                 Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\")
-                Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True).SetValue(GetHandlerCategoryKeyName(cTab.SelectedIndex), iTempText1.EventHandlerName)
+                Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlersDefaultSelection\", True).SetValue(GetHandlerCategoryKeyName(cTab.SelectedIndex), lbItem.EventHandlerName)
             End If
         Catch ex As Exception
 
@@ -1034,7 +1033,7 @@ Public Class frmMain
         ' reload handlers 
         GetAutoplayHandlers(cTab.SelectedIndex)
         ' Reselects by position, because reloading replaces every item.
-        Box.SelectedIndex = iTempText2
+        Box.SelectedIndex = SelectedIndex
     End Sub
     ' erzeugt und löscht ein Eintrag
     Sub Handler_Delete(ByVal DeleteFromAllCatagories As Boolean)
@@ -1044,11 +1043,11 @@ Public Class frmMain
         ' without a backup. Remove on an unused handler deletes its Handlers key. Every part is
         ' exported before it is deleted, and the exports are merged into one
         ' Deleted_Handler_<hash>.reg file.
-        Dim iTempText1 As ListBoxExItem = Box.SelectedItem
-        Dim TempStr0 As String = iTempText1.EventHandlerName
+        Dim lbItem As ListBoxExItem = Box.SelectedItem
+        Dim HandlerName As String = lbItem.EventHandlerName
         Dim TempIndex As _EventHandlers = cTab.SelectedIndex
-        Dim TempStr1 As String = GetHandlerCategoryKeyName(TempIndex)
-        Dim iTempText2 As Integer = Box.SelectedIndex
+        Dim Category As String = GetHandlerCategoryKeyName(TempIndex)
+        Dim SelectedIndex As Integer = Box.SelectedIndex
         Dim BkFileList As New ArrayList
         Dim msg As MsgBoxResult
 
@@ -1059,21 +1058,21 @@ Public Class frmMain
             If msg = MsgBoxResult.Yes Then
                 ' Order matters here. Each step backs up what it deletes, so all exports must
                 ' exist before DeleteSubKey below runs.
-                BkFileList.Add(DeleteHandlerInvokeVerb(iTempText1))
-                BkFileList.Add(DeleteFromAllCategories(TempStr0))
+                BkFileList.Add(DeleteHandlerInvokeVerb(lbItem))
+                BkFileList.Add(DeleteFromAllCategories(HandlerName))
                 Dim tempList As New ArrayList
-                Dim tempkey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\" + TempStr0, True)
+                Dim tempkey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\" + HandlerName, True)
                 tempList.Add(tempkey)
                 BkFileList.AddRange(Make_Backup(tempList, False))
                 Try
 
-                    Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\", True).DeleteSubKey(TempStr0, False)
+                    Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\", True).DeleteSubKey(HandlerName, False)
                 Catch ex As Exception
                     ShowErrorMsg(ex)
                 End Try
                 ' Entries that are "" or Nothing are skipped by MergebackupFiles as files that do
                 ' not exist.
-                MergebackupFiles(BkFileList, "Deleted_Handler_" & CreateHashFromString(TempStr0) & ".reg")
+                MergebackupFiles(BkFileList, "Deleted_Handler_" & CreateHashFromString(HandlerName) & ".reg")
             End If
         Else
 
@@ -1082,22 +1081,22 @@ Public Class frmMain
 
             ' handler is unused 
             If msg = MsgBoxResult.Yes Then
-                If iTempText1.UnUsed = True Then
+                If lbItem.UnUsed = True Then
                     ' create backuo 
-                    BkFileList.Add(DeleteHandlerInvokeVerb(iTempText1))
+                    BkFileList.Add(DeleteHandlerInvokeVerb(lbItem))
                     Dim tempList As New ArrayList
-                    Dim tempkey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\" + TempStr0, True)
+                    Dim tempkey As Microsoft.Win32.RegistryKey = Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers\" + HandlerName, True)
                     tempList.Add(tempkey)
                     BkFileList.AddRange(Make_Backup(tempList, False))
                     Try
-                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers", True).DeleteSubKey(iTempText1.EventHandlerName, False)
+                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\Handlers", True).DeleteSubKey(lbItem.EventHandlerName, False)
                     Catch ex As Exception
                         ShowErrorMsg(ex)
                     End Try
-                    MergebackupFiles(BkFileList, "Deleted_Handler_" & CreateHashFromString(TempStr0) & ".reg")
+                    MergebackupFiles(BkFileList, "Deleted_Handler_" & CreateHashFromString(HandlerName) & ".reg")
                 Else
                     Try
-                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + TempStr1, True).DeleteValue(TempStr0, False)
+                        Registry.LocalMachine.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Explorer\AutoplayHandlers\EventHandlers\" + Category, True).DeleteValue(HandlerName, False)
                     Catch ex As Exception
                         ShowErrorMsg(ex)
                     End Try
@@ -1113,9 +1112,9 @@ Public Class frmMain
             Try
                 ' If the last item was deleted, the selection moves back one. With an empty list
                 ' the index becomes -1, which clears the selection.
-                If iTempText2 > Box.Items.Count - 1 Then iTempText2 = iTempText2 - 1
+                If SelectedIndex > Box.Items.Count - 1 Then SelectedIndex = SelectedIndex - 1
                 Box.Focus()
-                Box.SelectedIndex = iTempText2
+                Box.SelectedIndex = SelectedIndex
             Catch ex As Exception
                 Box.SelectedIndex = 0
             End Try
@@ -2241,7 +2240,6 @@ Public Class frmMain
             Catch ex As Exception
             End Try
         End If
-        Dim p As String = path
         id = Shell("regedit.exe", AppWinStyle.NormalFocus)
         ' The keys are sent once regedit's window has started and takes input.
         Try
@@ -2252,8 +2250,8 @@ Public Class frmMain
         ' Each "\" is sent as a Right arrow, which expands the current node. Other characters are
         ' typed to jump to the matching child. Example: "HKEY_CURRENT_USER\Software" types the
         ' hive name, then Right, then "Software".
-        For i As Integer = 0 To p.Length - 1
-            letter = CStr(p.Chars(i))
+        For i As Integer = 0 To path.Length - 1
+            letter = CStr(path.Chars(i))
             If letter = "\" Then
                 System.Windows.Forms.SendKeys.Send("{RIGHT}")
             Else
@@ -2266,10 +2264,9 @@ Public Class frmMain
             ' Tab moves focus to the value list, where typing the name selects the value.
             SendKeys.SendWait("{TAB}")
             Thread.Sleep(100)
-            Dim n As String = name
             Dim l As String
-            For i As Integer = 0 To n.Length - 1
-                l = CStr(n.Chars(i))
+            For i As Integer = 0 To name.Length - 1
+                l = CStr(name.Chars(i))
                 If "+^%~(){}".Contains(l) Then l = "{" & l & "}"
                 SendKeys.Send(l.ToUpper)
             Next
