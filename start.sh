@@ -5,7 +5,7 @@ here=$(cd "$(dirname "$0")" && pwd)
 . "$here/stubs/env.sh"
 python3 "$here/stubs/update-server/server.py" "${APR_UPDATE_PORT:-8411}" "$here/stubs/update-server/updates" 2>/dev/null &
 server=$!
-mono "$here/001_AutoplayRepair/src/bin/Debug/AutoplayRepair.exe" "$@"
+mono "$here/AutoplayRepair/src/bin/Debug/AutoplayRepair.exe" "$@"
 status=$?
 kill $server
 exit $status
